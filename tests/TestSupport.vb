@@ -1,0 +1,89 @@
+Imports System.IO
+Imports System.Reflection
+Imports Microsoft.Win32
+
+''' <summary>
+''' Shared start for the tests: a fresh settings file and user key, made the way the host example's
+''' installer step makes them, then welsaVan's own start.
+''' </summary>
+Public Module TestSupport
+    ' Mirrors welsaVan's My.Resources.RKEYNAME (Friend there).
+    Public Const RKEYNAME As String = "SOFTWARE\lorroVan\welsaVan Pro"
+
+    Public ReadOnly Property LocalSettingsFile As String
+        Get
+            Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "lorroVan", "welsaVan Pro", "settings.sdf")
+        End Get
+    End Property
+
+    ''' <summary>Empty local settings file and no user choices, as on a new machine; then Utility's start.</summary>
+    Public Sub FreshStart(ByVal appName As String)
+        If File.Exists(LocalSettingsFile) Then File.Delete(LocalSettingsFile)
+        Registry.CurrentUser.DeleteSubKeyTree(RKEYNAME, False)
+        OfficeHost.Program.Install()
+        welsaVan.Utility.GetInstance.Initialize(appName)
+    End Sub
+End Module
+
+''' <summary>
+''' Answers the dialogs a job opens, as a user would: a timer on the job's thread finds the newest
+''' visible form and takes the next answer, either the text of the button to click or an action on
+''' the form. It keeps the text of every dialog it met; a dialog met with no answer left is closed
+''' and kept as "UNANSWERED: ...".
+''' </summary>
+Public Class DialogAnswerer
+    Implements IDisposable
+
+    Private ReadOnly m_Answers As Queue(Of Object)
+    Private ReadOnly m_Timer As New Timer With {.Interval = 150}
+    Public ReadOnly Seen As New List(Of String)
+
+    Public Sub New(ByVal ParamArray answers As Object())
+        m_Answers = New Queue(Of Object)(answers)
+        AddHandler m_Timer.Tick, AddressOf Answer
+        m_Timer.Start()
+    End Sub
+
+    ''' <summary>A MessageBox's text, else the form's title.</summary>
+    Public Shared Function TextOf(ByVal f As Form) As String
+        Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Return If(fi Is Nothing, f.Text, CStr(fi.GetValue(f)))
+    End Function
+
+    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+        Dim f As Form = Nothing
+        For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
+            If Application.OpenForms(i).Visible Then f = Application.OpenForms(i) : Exit For
+        Next
+        If f Is Nothing Then Exit Sub
+        If m_Answers.Count = 0 Then
+            If Not f.Modal Then Exit Sub
+            Seen.Add("UNANSWERED: " & TextOf(f))
+            f.Close()
+            Exit Sub
+        End If
+        Seen.Add(TextOf(f))
+        Dim a As Object = m_Answers.Dequeue()
+        If TypeOf a Is Action(Of Form) Then
+            CType(a, Action(Of Form))(f)
+        Else
+            Dim b As Button = FindButton(f, CStr(a))
+            If b Is Nothing Then Throw New InvalidOperationException("no button " & CStr(a) & " on " & TextOf(f))
+            b.PerformClick()
+        End If
+    End Sub
+
+    Private Shared Function FindButton(ByVal parent As Control, ByVal text As String) As Button
+        For Each c As Control In parent.Controls
+            If TypeOf c Is Button AndAlso c.Text.Replace("&", "") = text Then Return CType(c, Button)
+            Dim inner As Button = FindButton(c, text)
+            If inner IsNot Nothing Then Return inner
+        Next
+        Return Nothing
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        m_Timer.Stop()
+        m_Timer.Dispose()
+    End Sub
+End Class
