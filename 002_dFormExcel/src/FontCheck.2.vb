@@ -11,20 +11,8 @@ Partial Public Class FontCheck
     Implements IDisposable
 
 
-    Private Const MSG_FONTCHK_ALL_CONFIRM As String = _
-        "文書内を全てチェックするのに時間がかかることが予想されます。" & vbNewLine & _
-        "処理が終了するまでしばらくお待ちください。"
-
     'グラフのエラーメッセージ用
 
-
-    Private m_thisbook As Microsoft.Office.Interop.Excel.Workbook
-    Private m_yesno As Microsoft.VisualBasic.MsgBoxResult
-    Public m_FontchkList As Integer
-
-    Private m_strFontErrorName() As String
-    Private m_strHeadErrorIchi() As String
-    Private m_strHeadErrorName() As String
 
     ''' <summary>
     ''' ダイアログ表示用関数

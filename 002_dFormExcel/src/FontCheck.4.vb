@@ -5,31 +5,14 @@ Imports System.Windows.Forms
 Partial Public Class FontCheck : Implements IDisposable
     ' メッセージボックス属性 
     '名前を付けて保存用ダイアログ
-    Const DLG_EXTENTION_FILTER As String = "エクセルファイル(*.xls;*.xlsx)|*.xls;*.xlsx|すべてのファイル(*.*)|*.*"
 
     '一括チェック時、中断・終了メッセージ用
     ' [スレッドセーフファイルチェック状態]
-    ''' <summary>
-    ''' ChrW(12288) is the full-width space, used here to indent the list that follows.
-    ''' </summary>
-    Const MSG_FONTCHK_ALL_ERRFONT_NOT_EXISTS As String = vbCrLf & "なお違反フォントはありませんでした。" & vbCrLf & ChrW(12288)
-    Const MSG_FONTCHK_ALL_ERRFONT_EXISTS As String = vbCrLf & "なお検出した違反フォントは以下のとおりです。" & vbCrLf & ChrW(12288)
     '上書き保存確認メッセージ（実行前）
-    Const MSG_SAVEDOCUMENT_CONFIRM As String = "対象のブックは変更されています。変更の保存後でないと実行できません。" & vbCrLf & "今すぐ保存して実行しますか？"
     '上書き保存確認メッセージ（実行前読み取り専用）
     '別ファイル保存確認メッセージ（実行前）
-    Private m_oUtility As welsaVan.Utility
-    Private m_Check As Integer
     '様式名称
-    Private m_FormName As String
     '書式違反カウント
-    Private m_FontErrorCount As Int64
-    Private m_SizeErrorCount As Int64
-    Private m_ColorErrorCount As Int64
-    Private m_HeadErrorCount As Int64
-    Private m_HeadFontErrorCount As Int64
-    Private m_HeadSizeErrorCount As Int64
-    Private m_HeadColorErrorCount As Int64
 
 
     ''' <summary>

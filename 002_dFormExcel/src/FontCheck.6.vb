@@ -7,20 +7,6 @@ Imports System.Collections.Generic
 Partial Public Class FontCheck
 
     ''' <summary>
-    ''' book Property
-    ''' </summary>
-    Private Property m_thisbook() As Excel.Workbook
-
-
-    ''' <summary>
-    ''' チェックオプション　選択列(1)か行(0)の選択
-    ''' </summary>
-    Private Property m_Check() As Integer
-
-    Public Property m_FontchkList() As Integer
-
-
-    ''' <summary>
     ''' シート名、列名のftrftr, hdrhdrのフォントチェック
     ''' </summary>
     ''' <param name="strHF">シート名、列名のフッター、ヘッダーのデータ</param>

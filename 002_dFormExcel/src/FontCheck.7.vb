@@ -17,11 +17,6 @@ Partial Public Class FontCheck
 #End Region
 
 
-    ''' <summary>
-    ''' Zero makes the shape pass check each text with checkChara. Any other value is passed to
-    ''' FontSet instead.
-    ''' </summary>
-    Public Property m_FontchkList() As Integer
 
 #End Region
 

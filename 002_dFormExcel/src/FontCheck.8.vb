@@ -10,8 +10,6 @@ Partial Public Class FontCheck
 #End Region
 
 #Region "変数の定義"
-    Private m_FontCondition As Integer
-    Private m_FontdataSet As DataSet
 #End Region
 
 #Region "メソッド"

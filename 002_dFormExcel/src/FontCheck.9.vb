@@ -125,7 +125,7 @@ Partial Public Class FontCheck : Implements IDisposable
             Case 12 : s = "&K808000"
             Case 13 : s = "&K800080"
             Case 14 : s = "&K008080"
-            Case 15 : s = "&KHCHCHC"
+            Case 15 : s = "&KC0C0C0"
             Case 16 : s = "&K808080"
             Case 17 : s = "&K9999FF"
             Case 18 : s = "&K993366"

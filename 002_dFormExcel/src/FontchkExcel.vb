@@ -26,6 +26,7 @@ Public Class FontchkExcel : Implements IDisposable
     ''' character.
     ''' </summary>
     Private Const PB_CELL As Integer = 3
+    Private Const MSG_ERR_FILE_NOTHING As String = "ブックが選択されていません。終了します。"
 #End Region
 
 #Region "メンバー変数"
@@ -41,7 +42,7 @@ Public Class FontchkExcel : Implements IDisposable
     Private FontCheckC As New FontCheck(ALL_CHECK)
     Public Property FontForm As New FontchkForm
     Private Property m_yesno As DialogResult
-    Private WithEvents m_bw As ComponentModel.BackgroundWorker
+    Private WithEvents m_bw As System.ComponentModel.BackgroundWorker
     Dim Dic As New Dictionary(Of String, String)
 #End Region
 
@@ -61,6 +62,90 @@ Public Class FontchkExcel : Implements IDisposable
 #End Region
 
 #Region " フォント一覧チェック "
+
+    '=========================================================================
+    '	機能：Excelフォント一覧チェック制御
+    '         一覧作成（FONT_LIST）→ フォントと色の選択 → 選択フォントの色変更（ALL_CHECK）
+    ' 	引数：なし
+    '  戻値：なし
+    '=========================================================================
+    Public Sub FontchkExcelControl()
+        Dim PBar As welsaVan.ProgressDialog = Nothing
+
+        If IsNothing(m_thisbook) Then
+            MsgBox(MSG_ERR_FILE_NOTHING, MsgBoxStyle.Information, MSG_TITLE)
+            Exit Sub
+        End If
+
+        'ヘッダフィールド定義
+        Call initGridFont()
+
+        ' 前回の一覧があり再検索しないときは、保存したグリッド情報を戻す
+        If Ribbon.DGridCount > 0 Then
+            m_yesno = MsgBox("再検索しますか？", MsgBoxStyle.YesNo + MsgBoxStyle.Question, MSG_TITLE)
+            If m_yesno <> DialogResult.Yes Then
+                Dim hindex, i As Integer
+                For i = 0 To Math.Min(Ribbon.DGridCount, 100) - 1
+                    With FontForm.DataGridView1
+                        hindex = .Rows.Add()
+                        .Rows(hindex).Cells(0).Value = Ribbon.ChecBox(i)
+                        .Rows(hindex).Cells(1).Value = Ribbon.Fontnametbl(i)
+                        .Rows(hindex).Cells(2).Style.BackColor = Ribbon.Colortbl(i)
+                        .Rows(hindex).Cells(2).Style.SelectionBackColor = Ribbon.Colortbl(i)
+                        .Rows(hindex).Cells(3).Value = Ribbon.ColorNotbl(i)
+                    End With
+                Next
+                Call GridSetFontafter()
+                GoTo FONT_CHK_X
+            End If
+        End If
+
+        '一覧作成（ブック内の使用フォントをグリッドへ）
+        m_yesno = MsgBox(MSG_FONTCHK_ALL_CONFIRM, MsgBoxStyle.YesNo + MsgBoxStyle.Question, MSG_TITLE)
+        If m_yesno = DialogResult.No Then
+            Exit Sub
+        End If
+        FontCheckC.m_FontchkList = FONT_LIST
+        PBar = New welsaVan.ProgressDialog("Excel フォント一覧作成中", New System.ComponentModel.DoWorkEventHandler(AddressOf FontCheckAllRealProcess), m_thisbook.Sheets.Count)
+        PBar.ShowDialog()
+        PBar.Dispose()
+        If FontForm.DataGridView1.Rows.Count = 0 Then
+            MessageBox.Show("フォント情報はありませんでした。", MSG_TITLE)
+            Exit Sub
+        End If
+        Call GridSetFontafter()
+
+FONT_CHK_X:
+        Dim ret As DialogResult = FontForm.ShowDialog()
+
+        'フォーム情報保存（FontSet・FontSetHF が参照する）
+        Ribbon.DGridCount = Math.Min(FontForm.DataGridView1.Rows.Count, 100)
+        For j As Integer = 0 To Ribbon.DGridCount - 1
+            Ribbon.ChecBox(j) = FontForm.DataGridView1.Rows(j).Cells(0).Value
+            Ribbon.Fontnametbl(j) = FontForm.DataGridView1.Rows(j).Cells(1).Value
+            Ribbon.Colortbl(j) = FontForm.DataGridView1.Rows(j).Cells(2).Style.BackColor
+            Ribbon.ColorNotbl(j) = FontForm.DataGridView1.Rows(j).Cells(3).Value
+        Next
+
+        '選択されたフォントの色変更
+        If ret = DialogResult.OK Then
+            FontCheckC.SaveDocument(PB_SHEET)
+            m_yesno = MsgBox(MSG_FONTCHK_ALL_CONFIRM, MsgBoxStyle.YesNo + MsgBoxStyle.Question, MSG_TITLE)
+            If m_yesno <> DialogResult.No Then
+                FontCheckC.m_FontchkList = ALL_CHECK
+                PBar = New welsaVan.ProgressDialog("Excel フォント一覧チェック中", New System.ComponentModel.DoWorkEventHandler(AddressOf FontCheckC.FontCheckAllRealProcess), m_thisbook.Sheets.Count)
+                Select Case PBar.ShowDialog()
+                    Case DialogResult.OK
+                        MessageBox.Show("フォントチェック 終了", MSG_TITLE)
+                    Case DialogResult.Cancel
+                        MessageBox.Show("フォントチェック 中断", MSG_TITLE)
+                    Case DialogResult.Abort
+                        MessageBox.Show("フォントチェック　エラー: " & PBar.Error.Message)
+                End Select
+                PBar.Dispose()
+            End If
+        End If
+    End Sub
 
     '=========================================================================
     '	機能：Excelフォント一覧チェック処理（非同期処理）

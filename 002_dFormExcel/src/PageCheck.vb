@@ -105,7 +105,7 @@ Public Class PageCheck
     ''' Returns ERR_NOMAL (100) when the run stops early, otherwise the result of the last sheet
     ''' checked. ERR_PAGE (300) means that sheet matched no allowed page setting.
     ''' </summary>
-    Public Function Execute() As Integer
+    Public Function PageCheckControl() As Integer
         Dim code As Integer = ERR_NOMAL
 
         Dim defaultPaperSizeType As Integer = 1
@@ -153,7 +153,7 @@ Public Class PageCheck
             System.Windows.Forms.MessageBox.Show("セルの選択を解除してください。")
             Throw ex
         Finally
-            Execute = code
+            PageCheckControl = code
         End Try
     End Function
 

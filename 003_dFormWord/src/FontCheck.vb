@@ -1444,9 +1444,9 @@ Public Class FontCheck
         Dim blTarget As Boolean = False        ' 実行経過<->結果戻り
 
         Try
-            ' A null registered colour accepts any colour. Otherwise the stored value must equal
-            ' Word's Font.Color exactly, and Word reports the automatic colour as its own value,
-            ' not as black.
+            ' A null registered colour accepts any colour. Otherwise the registered colour, as RGB
+            ' (red in the low byte, as Word gives it), must equal Word's Font.Color exactly, and
+            ' Word reports the automatic colour as its own value, not as black.
             If True = IsDBNull(DB_COLOR) Then
                 blTarget = True
                 Exit Try

@@ -144,7 +144,7 @@ Public Class Ribbon
                     Me._Execute = Ribbon.EXE_NUM_PAGE_CHECK
                     Dim oPageCheck As New PageCheck
 
-                    oPageCheck.pagechksetup()
+                    oPageCheck.Execute()
                     oPageCheck.Dispose()
 
                 Case "PageChk2Btn"

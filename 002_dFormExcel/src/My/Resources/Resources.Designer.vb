@@ -41,5 +41,15 @@ Namespace My.Resources
                 resourceCulture = value
             End Set
         End Property
+        
+        '<summary>
+        '  Looks up a localized resource of type System.Drawing.Icon similar to (Icon).
+        '</summary>
+        Friend ReadOnly Property welsaVan() As System.Drawing.Icon
+            Get
+                Dim obj As Object = ResourceManager.GetObject("welsaVan", resourceCulture)
+                Return CType(obj,System.Drawing.Icon)
+            End Get
+        End Property
     End Module
 End Namespace
