@@ -14,6 +14,8 @@ Imports welsaVan
 Public Class ExcelTests
     Private Const ERR_NOMAL As Integer = 100, ERR_FONT As Integer = 200, ERR_FONT_SIZE As Integer = 210, ERR_FONT_COLOR As Integer = 220, ERR_PAGE As Integer = 300
 
+    Private Shared m_App As Excel.Application
+
     Private Shared Sub Exec(ByVal sql As String, ByVal ParamArray values As Object())
         Using conn As New SqlCeConnection With {.ConnectionString = "Data Source=" & LocalSettingsFile & ";"}
             conn.Open()
@@ -40,12 +42,12 @@ Public Class ExcelTests
         If Directory.Exists(dir) Then Directory.Delete(dir, True)
         Directory.CreateDirectory(dir)
         File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "book.xml"), Path.Combine(dir, "book.xml"))
-        Dim app As New Excel.Application()
-        app.Workbooks.Open(Path.Combine(dir, "book.xml"))
-        Dim addIn As New ThisAddIn(app)
+        m_App = New Excel.Application()
+        m_App.Workbooks.Open(Path.Combine(dir, "book.xml"))
+        Dim addIn As New ThisAddIn(m_App)
         addIn.ThisAddIn_Startup()
         CType(addIn.CreateRibbonExtensibilityObject(), Ribbon).Ribbon_Load(Nothing)
-        Return app.ActiveWorkbook
+        Return m_App.ActiveWorkbook
     End Function
 
     Private Shared Function Reopen(ByVal book As Excel.Workbook) As Excel.Workbook
@@ -63,22 +65,58 @@ Public Class ExcelTests
         Return CType(f.Controls.Find(name, True)(0), DataGridView)
     End Function
 
-    ''' <summary>Answer for a ProgressDialog: waits (pumping messages) until its run ends.</summary>
-    Private Shared ReadOnly Running As New Action(Of Form)(Sub(f)
-                                                              Do While f.Visible
-                                                                  Application.DoEvents()
-                                                              Loop
-                                                          End Sub)
+    ''' <summary>
+    ''' Answers the job's dialogs in order as TestSupport's DialogAnswerer does (button text or an action
+    ''' on the form), but answers each form only once and leaves a running ProgressDialog alone.
+    ''' </summary>
+    Private Class Answerer
+        Implements IDisposable
+        Private ReadOnly m_Answers As Queue(Of Object)
+        Private ReadOnly m_Done As New HashSet(Of Form)
+        Private ReadOnly m_Timer As New Timer With {.Interval = 150}
+        Public ReadOnly Seen As New List(Of String)
+
+        Public Sub New(ByVal ParamArray answers As Object())
+            m_Answers = New Queue(Of Object)(answers)
+            AddHandler m_Timer.Tick, AddressOf Answer
+            m_Timer.Start()
+        End Sub
+
+        Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+            Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.Modal AndAlso Not m_Done.Contains(x) AndAlso Not TypeOf x Is ProgressDialog)
+            If f Is Nothing OrElse m_Answers.Count = 0 Then Exit Sub
+            m_Done.Add(f)
+            Seen.Add(DialogAnswerer.TextOf(f))
+            Dim a As Object = m_Answers.Dequeue()
+            If TypeOf a Is Action(Of Form) Then CType(a, Action(Of Form))(f) Else Click(f, CStr(a))
+        End Sub
+
+        Public Shared Sub Click(ByVal parent As Control, ByVal text As String)
+            Dim all As New List(Of Control) From {parent}
+            For i As Integer = 0 To Integer.MaxValue
+                If i = all.Count Then Throw New InvalidOperationException("no button " & text & " on " & parent.Text)
+                If TypeOf all(i) Is Button AndAlso all(i).Text.Replace("&", "") = text Then CType(all(i), Button).PerformClick() : Exit Sub
+                all.AddRange(all(i).Controls.Cast(Of Control)())
+            Next
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            m_Timer.Dispose()
+        End Sub
+    End Class
+
+    ''' <summary>Calls a control's protected On... method, as the user's click would.</summary>
+    Private Shared Sub Raise(ByVal c As Control, ByVal method As String, ByVal e As EventArgs)
+        c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
+    End Sub
 
     <Fact>
     Public Sub FontChkBtn_ShowsViolationsAndAsksAtProtectedHiddenAndLastSheet()
         Dim book As Excel.Workbook = Start()
         book.Sheets(2).ProtectContents = True
         book.Sheets(2).Select()
-        Using d As New DialogAnswerer("Yes", "Yes", "Yes", "Yes", "No")
-            Dim fc As New FontCheck(1)
-            fc.FontCheckControl()
-            IO.File.WriteAllLines("/tmp/xl/seen.txt", d.Seen)
+        Using d As New Answerer("Yes", "Yes", "Yes", "Yes", "No")
+            Call New FontCheck(1).FontCheckControl()
             Assert.Equal(5, d.Seen.Count)
             Assert.Contains("[集計]　シートが保護されています。", d.Seen(0))
             Assert.Contains("[控え]シートは現在非表示", d.Seen(1))
@@ -93,13 +131,150 @@ Public Class ExcelTests
     Public Sub AllFontChkBtn_SavesACopyAndMarksViolationsByKind()
         Dim book As Excel.Workbook = Start()
         book.Sheets(3).Visible = Excel.XlSheetVisibility.xlSheetVisible
-        Using d As New DialogAnswerer("Yes", New Action(Of Form)(Sub(f)
-                                                                   IO.File.AppendAllText("/tmp/xl/act.txt", f.GetType().Name & ":" & f.Text & vbLf)
-                                                                   f.AcceptButton.PerformClick()
-                                                               End Sub), "Yes", Running, "OK")
-            Dim fc As New FontCheck(2)
-            fc.FontCheckControl()
-            IO.File.WriteAllLines("/tmp/xl/seen.txt", d.Seen)
+        Using d As New Answerer("Yes", "Yes", New Action(Of Form)(Sub(f) f.AcceptButton.PerformClick()), "Yes", "OK")
+            Call New FontCheck(2).FontCheckControl()
+            Assert.Contains("対象のブックは変更されています。", d.Seen(0))
+            Assert.Equal("名前を付けて保存", d.Seen(2))
+            Assert.Matches("27 箇所の違反(.|\n)*場所\t： 右ヘッダ(.|\n)*Arial， ＭＳ ゴシック", d.Seen(4))
+        End Using
+        Assert.Equal("ﾌｫﾝﾄﾁｪｯｸ_社内標準 ～ book.xml", book.Name)
+        book.Save()
+        Dim saved As Object = Reopen(book).Sheets(1)
+        Assert.Equal({1, 1, 1, 1, 7, 7}, Enumerable.Range(1, 6).Select(Function(i) CInt(saved.Cells(1, 1).Characters(i, 1).Font.ColorIndex)))
+        Assert.Equal(8, saved.Cells(2, 1).Font.ColorIndex)
+        Assert.Equal(6, saved.Cells(3, 2).Font.ColorIndex)
+        Assert.Equal(7, saved.Shapes(1).DrawingObject.Characters(4, 1).Font.ColorIndex)
+        Assert.Equal(6, saved.ChartObjects(1).Chart.Legend.Font.ColorIndex)
+        Assert.True(New Excel.Application().Workbooks.Open(Path.Combine(Path.GetDirectoryName(book.FullName), "book.xml")).Sheets(1).Cells(1, 1).Characters(5, 1).Font.ColorIndex = 3)
+    End Sub
+
+    <Fact>
+    Public Sub PageChkBtn_ShowsEachSheetOutsideTheAllowedPageSetups()
+        Start(tb:=1.5, lr:=1.5, hf:=0.5)
+        Using d As New Answerer("Yes", "No", "No")
+            Call New PageCheck().PageCheckControl()
+            Assert.Equal(3, d.Seen.Count)
+            Assert.Matches("許可されたページ設定ではありません。(.|\n)*A3 (.|\n)*：横(.|\n)*上マージン　\t：2.54 cm(.|\n)*ﾍｯﾀﾞﾏｰｼﾞﾝ　 \t：1.27 cm", d.Seen(0))
+            Assert.Contains("[控え]シートは現在非表示", d.Seen(1))
+            Assert.Contains("最終シートまで検索しました。", d.Seen(2))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PageChk2Btn_ListsPageSetupsInCmAndSelectsTheDoubleClickedSheet()
+        Dim book As Excel.Workbook = Start()
+        Dim rows As New List(Of String)
+        Using d As New Answerer("No", New Action(Of Form)(Sub(f)
+                                                                Dim g As DataGridView = Grid(f, "DataGridView6")
+                                                                rows.AddRange(g.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))))
+                                                                Raise(g, "OnCellDoubleClick", New DataGridViewCellEventArgs(0, 1))
+                                                                Answerer.Click(f, "閉じる")
+                                                            End Sub))
+            Call New PagechkExcel().PagechkExcelControl()
+            Assert.Contains("[控え]シートは現在非表示", d.Seen(0))
+        End Using
+        Assert.Equal({"1|A4 (21 cm x 29.7 cm) |縦|1.91cm|1.91cm|1.78cm|1.78cm|0.76cm|0.76cm",
+                      "2|A3 (29.7 cm x 42 cm) |横|2.54cm|2.54cm|2.54cm|2.54cm|1.27cm|1.27cm",
+                      "4|A4 (21 cm x 29.7 cm) |縦|1.91cm|1.91cm|1.78cm|1.78cm|0.76cm|0.76cm"}, rows)
+        Assert.Equal(2, book.ActiveSheet.Index)
+    End Sub
+
+    <Fact>
+    Public Sub FontChk2Btn_ListsTheBooksFontsAndRecoloursTheChosenOne()
+        Dim book As Excel.Workbook = Start()
+        Dim fonts As New List(Of String)
+        Dim choose As New Action(Of Form)(Sub(f)
+                                              Dim g As DataGridView = Grid(f, "DataGridView1")
+                                              fonts.AddRange(g.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value)))
+                                              g.Rows(fonts.IndexOf("Arial")).Selected = True
+                                              Raise(f.Controls.Find("cmbColor", True)(0), "OnClick", EventArgs.Empty)
+                                              Answerer.Click(f, "実行")
+                                          End Sub)
+        Dim green As New Action(Of Form)(Sub(f) CType(f.Controls.Find("ColorPanel", True)(0).Controls(9), Button).PerformClick())
+        Using d As New Answerer("Yes", "No", choose, green, "No", "Yes", "No", "OK")
+            Call New FontchkExcel().FontchkExcelControl()
+            Assert.Equal("フォントチェック 終了", d.Seen(7))
+        End Using
+        Assert.Equal({"Arial", "ＭＳ ゴシック", "ＭＳ 明朝", "ＭＳ Ｐゴシック"}, fonts.OrderBy(Function(s) s, StringComparer.Ordinal))
+        Assert.Equal(10, Ribbon.ColorNotbl(Array.IndexOf(Ribbon.Fontnametbl, "Arial")))
+        book.Save()
+        Dim saved As Excel.Workbook = Reopen(book)
+        Assert.Equal({1, 1, 1, 1, 10}, Enumerable.Range(1, 5).Select(Function(i) CInt(saved.Sheets(1).Cells(1, 1).Characters(i, 1).Font.ColorIndex)))
+        Assert.Equal(10, saved.Sheets(1).Cells(3, 1).Font.ColorIndex)
+        Assert.Equal(10, saved.Sheets(4).Legend.Font.ColorIndex)
+        Assert.Equal("&""Arial""&K008000&8&D", saved.Sheets(1).PageSetup.RightHeader)
+    End Sub
+
+    <Fact>
+    Public Sub PropertyBtn_ShowsTheBooksProperties()
+        Dim book As Excel.Workbook = Start()
+        Dim text As String = Nothing
+        Using d As New Answerer(New Action(Of Form)(Sub(f)
+                                                        text = f.Controls.OfType(Of TextBox)().First().Text
+                                                        Answerer.Click(f, "OK")
+                                                    End Sub))
+            Assert.True(m_App.Dialogs(Excel.XlBuiltInDialog.xlDialogProperties).Show())
+        End Using
+        Assert.Contains("book.xml", text)
+        Assert.Contains("author: 営業部", text)
+    End Sub
+
+    ''' <summary>Size rule (FontSizeDefine 0 minimum, 1 exact, 2 maximum) with name and colour; charIndex 0 = whole cell.</summary>
+    <Theory>
+    <InlineData(0, 1, 1, 1, ERR_NOMAL)>
+    <InlineData(0, 3, 2, 0, ERR_FONT_SIZE)>
+    <InlineData(2, 3, 2, 0, ERR_NOMAL)>
+    <InlineData(0, 1, 1, 3, ERR_NOMAL)>
+    <InlineData(1, 1, 1, 3, ERR_FONT_SIZE)>
+    <InlineData(2, 1, 1, 3, ERR_FONT_SIZE)>
+    <InlineData(0, 1, 1, 5, ERR_FONT)>
+    <InlineData(0, 2, 1, 1, ERR_FONT_COLOR)>
+    Public Sub FontCheckDBCollation_AppliesTheSizeRule(ByVal fontDef As Integer, ByVal row As Integer, ByVal col As Integer, ByVal charIndex As Integer, ByVal expected As Integer)
+        Dim book As Excel.Workbook = Start(fontDef)
+        Dim fc As New FontCheck(1), ds As New DataSet
+        Utility.GetInstance.SetFontdata(1, ds)
+        SetPrivate(fc, "m_FontdataSet", ds)
+        SetPrivate(fc, "m_FontCondition", fontDef)
+        Dim cell As Object = book.Sheets(1).Cells(row, col)
+        Assert.Equal(expected, fc.FontCheckDBCollation(If(charIndex = 0, cell, cell.Characters(charIndex, 1))))
+    End Sub
+
+    ''' <summary>Sheet 1 is A4 portrait, margins 1.91/1.78/0.76 cm; sheet 2 A3 landscape. Nothing = no limit.</summary>
+    <Theory>
+    <InlineData(0, 1, 9, 1, 1.9, 1.7, 0.7, ERR_NOMAL)>
+    <InlineData(0, 1, 9, 1, 1.9, 1.8, 0.7, ERR_PAGE)>
+    <InlineData(1, 1, 9, 1, 1.91, 1.78, 0.76, ERR_NOMAL)>
+    <InlineData(1, 1, 9, 1, 1.91, 1.78, 0.75, ERR_PAGE)>
+    <InlineData(2, 1, 9, 1, 2.0, 1.8, 0.8, ERR_NOMAL)>
+    <InlineData(2, 1, 9, 1, 1.9, 1.8, 0.8, ERR_PAGE)>
+    <InlineData(1, 1, 9, 1, Nothing, Nothing, Nothing, ERR_NOMAL)>
+    <InlineData(0, 2, 9, 1, Nothing, Nothing, Nothing, ERR_PAGE)>
+    <InlineData(0, 2, -1, -1, Nothing, Nothing, Nothing, ERR_NOMAL)>
+    Public Sub PageCheckDBCollation_AppliesTheMarginRule(ByVal pageDef As Integer, ByVal sheet As Integer, ByVal paper As Integer, ByVal orientation As Integer, ByVal tb As Object, ByVal lr As Object, ByVal hf As Object, ByVal expected As Integer)
+        Dim book As Excel.Workbook = Start(0, pageDef, paper, orientation, tb, lr, hf)
+        Dim pc As New PageCheck(), ds As New DataSet
+        Utility.GetInstance.SetPagedata(1, ds)
+        SetPrivate(pc, "m_PagedataSet", ds)
+        SetPrivate(pc, "m_PageCondition", pageDef)
+        Assert.Equal(expected, pc.CheckDBCollation(book.Sheets(sheet).PageSetup))
+    End Sub
+
+    ''' <summary>Header codes (&"font,style", &size, &K colour, fields) split into runs; each hit as kind,text,font,size.</summary>
+    <Theory>
+    <InlineData("&""ＭＳ 明朝,太字""&12社外秘&P / &N", "")>
+    <InlineData("abc&""Arial""xyz", "フォント,xyz,Arial,11")>
+    <InlineData("&8小さい", "サイズ,小さい,ＭＳ Ｐゴシック,8")>
+    <InlineData("&KFF0000赤", "色,赤,ＭＳ Ｐゴシック,11")>
+    <InlineData("&""Arial""&D", "フォント,,Arial,11|フォント,&[日付],Arial,11")>
+    Public Sub FontCheckHF_ParsesHeaderCodesIntoRuns(ByVal header As String, ByVal expected As String)
+        Dim book As Excel.Workbook = Start()
+        book.Sheets(2).PageSetup.LeftHeader = header
+        book.Sheets(2).Select()
+        Dim hits As String() = expected.Split({"|"c}, StringSplitOptions.RemoveEmptyEntries)
+        Using d As New Answerer(Enumerable.Repeat(Of Object)("Yes", hits.Length).Concat({"No", "No"}).ToArray())
+            Call New FontCheck(1).FontCheckControl()
+            Dim re As New Text.RegularExpressions.Regex("場所\t：左ヘッダ\r\n違反\t：(.*)\r\n文字\t：(.*)\r\nフォント\t：(.*)\r\nサイズ\t：(.*)\r\n")
+            Assert.Equal(hits, d.Seen.Select(Function(s) re.Match(s)).Where(Function(m) m.Success).Select(Function(m) String.Join(",", m.Groups.Cast(Of Text.RegularExpressions.Group).Skip(1).Select(Function(g) g.Value))))
         End Using
     End Sub
 

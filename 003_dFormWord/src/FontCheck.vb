@@ -1318,7 +1318,7 @@ Public Class FontCheck
                 If True = _
                     (NameMatching(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontName"), Font_Name) _
                     And SizeMatching(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontSize"), CDec(Font.Size)) _
-                    And ColorMatching(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontColor"), CDec(Font.Color))) _
+                    And ColorMatching(IIf(IsDBNull(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontColor")), DBNull.Value, RGB(cr, cg, cb)), CDec(Font.Color))) _
                         Then
                     _nResult = ERR_NOMAL
                     Exit Function

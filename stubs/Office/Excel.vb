@@ -135,7 +135,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 sh.Read(el)
             Next
             ActiveSheet = Sheets(CInt(If(CStr(root.Attribute("active")), "1")))
-            m_saved = ToXml().ToString()
+            Saved = True
         End Sub
 
         Public ReadOnly Property Name As String
@@ -150,13 +150,13 @@ Namespace Global.Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ''' <summary>True while the book equals what was last loaded or written.</summary>
+        ''' <summary>True while the book (apart from which sheet is active) equals what was last loaded or written.</summary>
         Public Property Saved As Boolean
             Get
-                Return m_saved = ToXml().ToString()
+                Return m_saved = Content()
             End Get
             Set(ByVal value As Boolean)
-                m_saved = If(value, ToXml().ToString(), Nothing)
+                m_saved = If(value, Content(), Nothing)
             End Set
         End Property
 
@@ -175,6 +175,12 @@ Namespace Global.Microsoft.Office.Interop.Excel
             FullName = Path.GetFullPath(CStr(Filename))
             Save()
         End Sub
+
+        Private Function Content() As String
+            Dim root As XElement = ToXml()
+            root.Attribute("active").Remove()
+            Return root.ToString()
+        End Function
 
         Friend Function ToXml() As XElement
             Dim root As New XElement("workbook", Normal.Attributes(), New XAttribute("active", CType(ActiveSheet, SheetBase).Index), Properties)

@@ -199,10 +199,7 @@ Namespace Global.Microsoft.Office.Interop.Word
             End Get
         End Property
 
-        Public Property HighlightColorIndex As WdColorIndex
-            Get
-                Return CType(New Font(Me).Common(Function(c) c.Highlight, 9999999), WdColorIndex)
-            End Get
+        Public WriteOnly Property HighlightColorIndex As WdColorIndex
             Set(ByVal value As WdColorIndex)
                 For Each c As Ch In Chars()
                     c.Highlight = value
