@@ -21,6 +21,9 @@ Public Module TestSupport
         If File.Exists(LocalSettingsFile) Then File.Delete(LocalSettingsFile)
         Registry.CurrentUser.DeleteSubKeyTree(RKEYNAME, False)
         OfficeHost.Program.Install()
+        ' Excel and Word each load welsaVan in a process of their own; the tests run both in one, so
+        ' the paper list starts empty again, as in a new host process.
+        GetType(welsaVan.Utility).GetProperty("m_PaperSize", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).SetValue(welsaVan.Utility.GetInstance, Nothing)
         welsaVan.Utility.GetInstance.Initialize(appName)
     End Sub
 End Module
@@ -36,6 +39,7 @@ Public Class DialogAnswerer
 
     Private ReadOnly m_Answers As Queue(Of Object)
     Private ReadOnly m_Timer As New Timer With {.Interval = 150}
+    Private m_Busy As Boolean
     Public ReadOnly Seen As New List(Of String)
 
     Public Sub New(ByVal ParamArray answers As Object())
@@ -51,11 +55,10 @@ Public Class DialogAnswerer
     End Function
 
     Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
-        Dim f As Form = Nothing
-        For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
-            If Application.OpenForms(i).Visible Then f = Application.OpenForms(i) : Exit For
-        Next
-        If f Is Nothing Then Exit Sub
+        ' The progress window is no question; an answer runs after the tick, because Mono fires no
+        ' further tick while a tick's handler waits in a dialog that the answer opened.
+        Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible)
+        If m_Busy OrElse f Is Nothing OrElse TypeOf f Is welsaVan.ProgressDialog Then Exit Sub
         If m_Answers.Count = 0 Then
             If Not f.Modal Then Exit Sub
             Seen.Add("UNANSWERED: " & TextOf(f))
@@ -64,13 +67,17 @@ Public Class DialogAnswerer
         End If
         Seen.Add(TextOf(f))
         Dim a As Object = m_Answers.Dequeue()
-        If TypeOf a Is Action(Of Form) Then
-            CType(a, Action(Of Form))(f)
-        Else
-            Dim b As Button = FindButton(f, CStr(a))
-            If b Is Nothing Then Throw New InvalidOperationException("no button " & CStr(a) & " on " & TextOf(f))
-            b.PerformClick()
-        End If
+        m_Busy = True
+        f.BeginInvoke(Sub()
+                          m_Busy = False
+                          If TypeOf a Is Action(Of Form) Then
+                              CType(a, Action(Of Form))(f)
+                          Else
+                              Dim b As Button = FindButton(f, CStr(a))
+                              If b Is Nothing Then Throw New InvalidOperationException("no button " & CStr(a) & " on " & TextOf(f))
+                              b.PerformClick()
+                          End If
+                      End Sub)
     End Sub
 
     Private Shared Function FindButton(ByVal parent As Control, ByVal text As String) As Button

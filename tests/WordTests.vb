@@ -52,59 +52,12 @@ Public Class WordTests
         Return XDocument.Load(doc.FullName).Descendants("r").Where(Function(r) r.@highlight IsNot Nothing).Select(Function(r) r.Value & "=" & r.@highlight).ToArray()
     End Function
 
-    ''' <summary>
-    ''' Answers dialogs in turn like DialogAnswerer, but lets the ProgressDialog run unanswered and
-    ''' acts after the timer's tick, so that an answer may open a further modal dialog.
-    ''' </summary>
-    Private Class Answers
-        Implements IDisposable
-        Private ReadOnly m_Left As Queue(Of Object)
-        Private ReadOnly m_Timer As New Timer With {.Interval = 150}
-        Private m_Busy As Boolean
-        Public ReadOnly Seen As New List(Of String)
-
-        Public Sub New(ByVal ParamArray answers As Object())
-            m_Left = New Queue(Of Object)(answers)
-            AddHandler m_Timer.Tick, AddressOf Answer
-            m_Timer.Start()
-        End Sub
-
-        Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
-            Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible)
-            If m_Busy OrElse f Is Nothing OrElse TypeOf f Is welsaVan.ProgressDialog OrElse Not f.Modal Then Exit Sub
-            Seen.Add(DialogAnswerer.TextOf(f))
-            If m_Left.Count = 0 Then
-                Seen(Seen.Count - 1) = "UNANSWERED: " & Seen.Last()
-                f.Close()
-                Exit Sub
-            End If
-            Dim a As Object = m_Left.Dequeue()
-            m_Busy = True
-            f.BeginInvoke(Sub()
-                              m_Busy = False
-                              If TypeOf a Is Action(Of Form) Then CType(a, Action(Of Form))(f) Else Find(f, CStr(a)).PerformClick()
-                          End Sub)
-        End Sub
-
-        Private Shared Function Find(ByVal parent As Control, ByVal text As String) As Button
-            For Each c As Control In parent.Controls
-                Dim b As Button = If(TypeOf c Is Button AndAlso c.Text.Replace("&", "") = text, CType(c, Button), Find(c, text))
-                If b IsNot Nothing Then Return b
-            Next
-            Return Nothing
-        End Function
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            m_Timer.Dispose()
-        End Sub
-    End Class
-
     <Fact>
     Public Sub FontChkBtn_GoesOnFromTheSelectionAndWrapsToTheTop()
         Dim doc As Word.Document = Start()
         Dim last As Integer = doc.Range().End - 1
         doc.Range(last, last).Select()
-        Using a As New Answers("Yes", "Yes", "Yes", "Yes", "No")
+        Using a As New DialogAnswerer("Yes", "Yes", "Yes", "Yes", "No")
             Call New FontCheck(1).FontCheckControl()
             Assert.Equal(5, a.Seen.Count)
             Assert.Matches("場所 : ヘッダー・フッター内テキストボックス(.|\n)*：フォント(.|\n)*：v", a.Seen(0))
@@ -119,7 +72,7 @@ Public Class WordTests
     Public Sub AllFontChkBtn_SavesCopiesAndHighlightsEachKind()
         Dim doc As Word.Document = Start()
         doc.Saved = False
-        Using a As New Answers("Yes", "Yes", "Save", "OK")
+        Using a As New DialogAnswerer("Yes", "Yes", "Save", "OK")
             Call New FontCheck(2).FontCheckControl()
             Assert.Contains("今すぐ保存して実行しますか？", a.Seen(0))
             Assert.Contains("15 箇所の違反", a.Seen(3))
@@ -133,7 +86,7 @@ Public Class WordTests
     <Fact>
     Public Sub PageChkBtn_ShowsTheSectionOutsideTheAllowedSetups()
         Start()
-        Using a As New Answers("Yes", "No")
+        Using a As New DialogAnswerer("Yes", "No")
             Assert.Equal(300, New PageCheck().Execute())
             Assert.Equal(2, a.Seen.Count)
             Assert.Matches("\[セクション：2 \](.|\n)*B5 \(182 mm x 257 mm\)(.|\n)*：横(.|\n)*上マージン 　\t：25.4 mm(.|\n)*ﾌｯﾀﾏｰｼﾞﾝ 　\t：12.7 mm", a.Seen(0))
@@ -151,7 +104,7 @@ Public Class WordTests
                 rows.AddRange(g.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) CStr(c.Value)))))
                 GetType(DataGridView).GetMethod("OnCellDoubleClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(g, {New DataGridViewCellEventArgs(0, 1)})
             End Sub)
-        Using a As New Answers(dblClick, "閉じる")
+        Using a As New DialogAnswerer(dblClick, "閉じる")
             Call New PagechkWord().PagechkWordControl()
         End Using
         Assert.Equal({"1|A4 (210 mm x 297 mm) |縦|35mm|30mm|30mm|30mm|15mm|17.5mm", "2|B5 (182 mm x 257 mm) |横|25.4mm|25.4mm|25.4mm|25.4mm|12.7mm|12.7mm"}, rows)
@@ -175,7 +128,7 @@ Public Class WordTests
     <Fact>
     Public Sub FontChk2Btn_HighlightsTheTickedFontsAndKeepsTheList()
         Dim doc As Word.Document = Start()
-        Using a As New Answers("Yes", Pick("Arial"), Colour(6), Pick("ＭＳ ゴシック"), Colour(3), "実行", "Yes", "Save", "Yes", "OK")
+        Using a As New DialogAnswerer("Yes", Pick("Arial"), Colour(6), Pick("ＭＳ ゴシック"), Colour(3), "実行", "Yes", "Save", "Yes", "OK")
             Call New FontchkWord().FontchkWordControl()
             Assert.Equal("フォントチェック 終了", a.Seen.Last())
         End Using
@@ -195,7 +148,7 @@ Public Class WordTests
                                             shown = f.Text & ":" & f.Controls.OfType(Of TextBox)().First().Text
                                             f.Close()
                                         End Sub)
-        Using a As New Answers(If(withRevisions, New Object() {"Yes", look}, New Object() {"OK"}))
+        Using a As New DialogAnswerer(If(withRevisions, New Object() {"Yes", look}, New Object() {"OK"}))
             Call New RevisionCheck().RevisionCheckControl()
             Assert.Contains(If(withRevisions, "文書中に変更履歴の存在を検出しました。", "変更履歴はありませんでした。"), a.Seen(0))
         End Using
@@ -206,7 +159,7 @@ Public Class WordTests
     Public Sub PropertyBtn_OpensTheDocumentPropertiesWindow()
         Start()
         Dim shown As String = Nothing
-        Using a As New Answers(New Action(Of Form)(Sub(f)
+        Using a As New DialogAnswerer(New Action(Of Form)(Sub(f)
                                                         shown = f.Text & ":" & f.Controls.OfType(Of TextBox)().First().Text
                                                         f.Close()
                                                     End Sub))
@@ -236,7 +189,7 @@ Public Class WordTests
         If choice <> "" Then doc.Range(para.Start, para.End - 1).Select()
         Dim answers As Object() = If(choice = "", New Object() {"実行", "OK", "閉じる"},
             New Object() {New Action(Of Form)(Sub(f) f.Controls.OfType(Of RadioButton)().First(Function(r) r.Text = choice).Checked = True), "実行"})
-        Using a As New Answers(answers)
+        Using a As New DialogAnswerer(answers)
             Using tc As New TextConvert
                 tc.ShowDialog()
             End Using

@@ -21,7 +21,8 @@ Namespace Global.System.Data.SqlServerCe
                 b.ConnectionString = value
                 Dim file As String = ""
                 If b.ContainsKey("Data Source") Then file = CStr(b("Data Source"))
-                ' The password part is dropped: the files here are not encrypted.
+                ' The password part is dropped: the files here are not encrypted. The native library
+                ' opens the path as given (MONO_IOMAP maps managed IO only), so backslashes are turned.
                 If IO.Path.DirectorySeparatorChar = "/"c Then file = file.Replace("\"c, "/"c)
                 Inner.ConnectionString = "Data Source=" & file & ";Version=3"
             End Set
@@ -39,7 +40,10 @@ Namespace Global.System.Data.SqlServerCe
             Inner.Dispose()
         End Sub
 
-        ''' <summary>Maps what SQLite lacks in the SQL the product gives; all else runs unchanged.</summary>
+        ''' <summary>
+        ''' Maps what SQLite lacks in the SQL the product gives; all else runs unchanged.
+        ''' @@IDENTITY becomes last_insert_rowid(), which SQLite keeps per connection.
+        ''' </summary>
         Friend Shared Function MapSql(sql As String) As String
             Return sql.Replace("@@IDENTITY", "last_insert_rowid()")
         End Function
