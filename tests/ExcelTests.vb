@@ -65,46 +65,6 @@ Public Class ExcelTests
         Return CType(f.Controls.Find(name, True)(0), DataGridView)
     End Function
 
-    ''' <summary>
-    ''' Answers the job's dialogs in order as TestSupport's DialogAnswerer does (button text or an action
-    ''' on the form), but answers each form only once and leaves a running ProgressDialog alone.
-    ''' </summary>
-    Private Class Answerer
-        Implements IDisposable
-        Private ReadOnly m_Answers As Queue(Of Object)
-        Private ReadOnly m_Done As New HashSet(Of Form)
-        Private ReadOnly m_Timer As New Timer With {.Interval = 150}
-        Public ReadOnly Seen As New List(Of String)
-
-        Public Sub New(ByVal ParamArray answers As Object())
-            m_Answers = New Queue(Of Object)(answers)
-            AddHandler m_Timer.Tick, AddressOf Answer
-            m_Timer.Start()
-        End Sub
-
-        Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
-            Dim f As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(x) x.Visible AndAlso x.Modal AndAlso Not m_Done.Contains(x) AndAlso Not TypeOf x Is ProgressDialog)
-            If f Is Nothing OrElse m_Answers.Count = 0 Then Exit Sub
-            m_Done.Add(f)
-            Seen.Add(DialogAnswerer.TextOf(f))
-            Dim a As Object = m_Answers.Dequeue()
-            If TypeOf a Is Action(Of Form) Then CType(a, Action(Of Form))(f) Else Click(f, CStr(a))
-        End Sub
-
-        Public Shared Sub Click(ByVal parent As Control, ByVal text As String)
-            Dim all As New List(Of Control) From {parent}
-            For i As Integer = 0 To Integer.MaxValue
-                If i = all.Count Then Throw New InvalidOperationException("no button " & text & " on " & parent.Text)
-                If TypeOf all(i) Is Button AndAlso all(i).Text.Replace("&", "") = text Then CType(all(i), Button).PerformClick() : Exit Sub
-                all.AddRange(all(i).Controls.Cast(Of Control)())
-            Next
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            m_Timer.Dispose()
-        End Sub
-    End Class
-
     ''' <summary>Calls a control's protected On... method, as the user's click would.</summary>
     Private Shared Sub Raise(ByVal c As Control, ByVal method As String, ByVal e As EventArgs)
         c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
@@ -115,7 +75,7 @@ Public Class ExcelTests
         Dim book As Excel.Workbook = Start()
         book.Sheets(2).ProtectContents = True
         book.Sheets(2).Select()
-        Using d As New Answerer("Yes", "Yes", "Yes", "Yes", "No")
+        Using d As New DialogAnswerer("Yes", "Yes", "Yes", "Yes", "No")
             Call New FontCheck(1).FontCheckControl()
             Assert.Equal(5, d.Seen.Count)
             Assert.Contains("[集計]　シートが保護されています。", d.Seen(0))
@@ -131,7 +91,7 @@ Public Class ExcelTests
     Public Sub AllFontChkBtn_SavesACopyAndMarksViolationsByKind()
         Dim book As Excel.Workbook = Start()
         book.Sheets(3).Visible = Excel.XlSheetVisibility.xlSheetVisible
-        Using d As New Answerer("Yes", "Yes", New Action(Of Form)(Sub(f) f.AcceptButton.PerformClick()), "Yes", "OK")
+        Using d As New DialogAnswerer("Yes", "Yes", New Action(Of Form)(Sub(f) f.AcceptButton.PerformClick()), "Yes", "OK")
             Call New FontCheck(2).FontCheckControl()
             Assert.Contains("対象のブックは変更されています。", d.Seen(0))
             Assert.Equal("名前を付けて保存", d.Seen(2))
@@ -145,13 +105,13 @@ Public Class ExcelTests
         Assert.Equal(6, saved.Cells(3, 2).Font.ColorIndex)
         Assert.Equal(7, saved.Shapes(1).DrawingObject.Characters(4, 1).Font.ColorIndex)
         Assert.Equal(6, saved.ChartObjects(1).Chart.Legend.Font.ColorIndex)
-        Assert.True(New Excel.Application().Workbooks.Open(Path.Combine(Path.GetDirectoryName(book.FullName), "book.xml")).Sheets(1).Cells(1, 1).Characters(5, 1).Font.ColorIndex = 3)
+        Assert.Equal(3, New Excel.Application().Workbooks.Open(Path.Combine(Path.GetDirectoryName(book.FullName), "book.xml")).Sheets(1).Cells(1, 1).Characters(5, 1).Font.ColorIndex)
     End Sub
 
     <Fact>
     Public Sub PageChkBtn_ShowsEachSheetOutsideTheAllowedPageSetups()
-        Start(tb:=1.5, lr:=1.5, hf:=0.5)
-        Using d As New Answerer("Yes", "No", "No")
+        Start()
+        Using d As New DialogAnswerer("Yes", "No", "No")
             Call New PageCheck().PageCheckControl()
             Assert.Equal(3, d.Seen.Count)
             Assert.Matches("許可されたページ設定ではありません。(.|\n)*A3 (.|\n)*：横(.|\n)*上マージン　\t：2.54 cm(.|\n)*ﾍｯﾀﾞﾏｰｼﾞﾝ　 \t：1.27 cm", d.Seen(0))
@@ -164,11 +124,11 @@ Public Class ExcelTests
     Public Sub PageChk2Btn_ListsPageSetupsInCmAndSelectsTheDoubleClickedSheet()
         Dim book As Excel.Workbook = Start()
         Dim rows As New List(Of String)
-        Using d As New Answerer("No", New Action(Of Form)(Sub(f)
+        Using d As New DialogAnswerer("No", New Action(Of Form)(Sub(f)
                                                                 Dim g As DataGridView = Grid(f, "DataGridView6")
                                                                 rows.AddRange(g.Rows.Cast(Of DataGridViewRow).Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell).Select(Function(c) c.Value))))
                                                                 Raise(g, "OnCellDoubleClick", New DataGridViewCellEventArgs(0, 1))
-                                                                Answerer.Click(f, "閉じる")
+                                                                CType(f.Controls.Find("Cancel_Button", True)(0), Button).PerformClick()
                                                             End Sub))
             Call New PagechkExcel().PagechkExcelControl()
             Assert.Contains("[控え]シートは現在非表示", d.Seen(0))
@@ -188,30 +148,29 @@ Public Class ExcelTests
                                               fonts.AddRange(g.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value)))
                                               g.Rows(fonts.IndexOf("Arial")).Selected = True
                                               Raise(f.Controls.Find("cmbColor", True)(0), "OnClick", EventArgs.Empty)
-                                              Answerer.Click(f, "実行")
                                           End Sub)
-        Dim green As New Action(Of Form)(Sub(f) CType(f.Controls.Find("ColorPanel", True)(0).Controls(9), Button).PerformClick())
-        Using d As New Answerer("Yes", "No", choose, green, "No", "Yes", "No", "OK")
+        Dim silver As New Action(Of Form)(Sub(f) CType(f.Controls.Find("ColorPanel", True)(0).Controls(14), Button).PerformClick())
+        Using d As New DialogAnswerer("Yes", "No", choose, silver, "実行", "No", "Yes", "No", "OK")
             Call New FontchkExcel().FontchkExcelControl()
-            Assert.Equal("フォントチェック 終了", d.Seen(7))
+            Assert.Equal("フォントチェック 終了", d.Seen(8))
         End Using
         Assert.Equal({"Arial", "ＭＳ ゴシック", "ＭＳ 明朝", "ＭＳ Ｐゴシック"}, fonts.OrderBy(Function(s) s, StringComparer.Ordinal))
-        Assert.Equal(10, Ribbon.ColorNotbl(Array.IndexOf(Ribbon.Fontnametbl, "Arial")))
+        Assert.Equal(15, Ribbon.ColorNotbl(Array.IndexOf(Ribbon.Fontnametbl, "Arial")))
         book.Save()
         Dim saved As Excel.Workbook = Reopen(book)
-        Assert.Equal({1, 1, 1, 1, 10}, Enumerable.Range(1, 5).Select(Function(i) CInt(saved.Sheets(1).Cells(1, 1).Characters(i, 1).Font.ColorIndex)))
-        Assert.Equal(10, saved.Sheets(1).Cells(3, 1).Font.ColorIndex)
-        Assert.Equal(10, saved.Sheets(4).Legend.Font.ColorIndex)
-        Assert.Equal("&""Arial""&K008000&8&D", saved.Sheets(1).PageSetup.RightHeader)
+        Assert.Equal({1, 1, 1, 1, 15}, Enumerable.Range(1, 5).Select(Function(i) CInt(saved.Sheets(1).Cells(1, 1).Characters(i, 1).Font.ColorIndex)))
+        Assert.Equal(15, saved.Sheets(1).Cells(3, 1).Font.ColorIndex)
+        Assert.Equal(15, saved.Sheets(4).Legend.Font.ColorIndex)
+        Assert.Equal("&""Arial""&KC0C0C0&8&D", saved.Sheets(1).PageSetup.RightHeader)
     End Sub
 
     <Fact>
     Public Sub PropertyBtn_ShowsTheBooksProperties()
-        Dim book As Excel.Workbook = Start()
+        Start()
         Dim text As String = Nothing
-        Using d As New Answerer(New Action(Of Form)(Sub(f)
+        Using d As New DialogAnswerer(New Action(Of Form)(Sub(f)
                                                         text = f.Controls.OfType(Of TextBox)().First().Text
-                                                        Answerer.Click(f, "OK")
+                                                        f.AcceptButton.PerformClick()
                                                     End Sub))
             Assert.True(m_App.Dialogs(Excel.XlBuiltInDialog.xlDialogProperties).Show())
         End Using
@@ -261,6 +220,7 @@ Public Class ExcelTests
 
     ''' <summary>Header codes (&"font,style", &size, &K colour, fields) split into runs; each hit as kind,text,font,size.</summary>
     <Theory>
+    <InlineData("社外秘", "")>
     <InlineData("&""ＭＳ 明朝,太字""&12社外秘&P / &N", "")>
     <InlineData("abc&""Arial""xyz", "フォント,xyz,Arial,11")>
     <InlineData("&8小さい", "サイズ,小さい,ＭＳ Ｐゴシック,8")>
@@ -271,7 +231,7 @@ Public Class ExcelTests
         book.Sheets(2).PageSetup.LeftHeader = header
         book.Sheets(2).Select()
         Dim hits As String() = expected.Split({"|"c}, StringSplitOptions.RemoveEmptyEntries)
-        Using d As New Answerer(Enumerable.Repeat(Of Object)("Yes", hits.Length).Concat({"No", "No"}).ToArray())
+        Using d As New DialogAnswerer(Enumerable.Repeat(Of Object)("Yes", hits.Length).Concat({"No", "No"}).ToArray())
             Call New FontCheck(1).FontCheckControl()
             Dim re As New Text.RegularExpressions.Regex("場所\t：左ヘッダ\r\n違反\t：(.*)\r\n文字\t：(.*)\r\nフォント\t：(.*)\r\nサイズ\t：(.*)\r\n")
             Assert.Equal(hits, d.Seen.Select(Function(s) re.Match(s)).Where(Function(m) m.Success).Select(Function(m) String.Join(",", m.Groups.Cast(Of Text.RegularExpressions.Group).Skip(1).Select(Function(g) g.Value))))

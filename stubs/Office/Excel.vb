@@ -87,31 +87,12 @@ Namespace Global.Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Workbooks
-        Implements IEnumerable
-        Private ReadOnly m_books As New List(Of Workbook)
         Friend Active As Workbook
 
+        ''' <summary>Opens a book; the last one opened is the active one.</summary>
         Public Function Open(ByVal Filename As String) As Workbook
-            Dim book As New Workbook(Path.GetFullPath(Filename))
-            m_books.Add(book)
-            Active = book
-            Return book
-        End Function
-
-        Public ReadOnly Property Count As Integer
-            Get
-                Return m_books.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal Index As Integer) As Workbook
-            Get
-                Return m_books(Index - 1)
-            End Get
-        End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return m_books.GetEnumerator()
+            Active = New Workbook(Path.GetFullPath(Filename))
+            Return Active
         End Function
     End Class
 
@@ -162,7 +143,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
 
         Public ReadOnly Property Styles(ByVal Index As Object) As Style
             Get
-                Return New Style With {.Name = CStr(Index), .Font = New Font(New List(Of CharFormat) From {Normal})}
+                Return New Style With {.Font = New Font(New List(Of CharFormat) From {Normal})}
             End Get
         End Property
 
@@ -192,12 +173,10 @@ Namespace Global.Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Style
-        Public Property Name As String
         Public Property Font As Font
     End Class
 
     Public Class Sheets
-        Implements IEnumerable
         Friend ReadOnly List As New List(Of SheetBase)
 
         Public ReadOnly Property Count As Integer
@@ -206,17 +185,12 @@ Namespace Global.Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ''' <summary>By 1-based position or by name.</summary>
+        ''' <summary>By 1-based position.</summary>
         Default Public ReadOnly Property Item(ByVal Index As Object) As Object
             Get
-                If TypeOf Index Is String Then Return List.Find(Function(s) s.Name = CStr(Index))
                 Return List(CInt(Index) - 1)
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>What worksheets and chart sheets have in common.</summary>
@@ -463,7 +437,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
     End Class
 
     ''' <summary>Format of one character.</summary>
-    Public Class CharFormat
+    Friend Class CharFormat
         Public Name As String, Size As Double, Color As Integer, Bold As Boolean, Italic As Boolean
 
         Friend Function Clone() As CharFormat
@@ -492,7 +466,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
     End Class
 
     ''' <summary>Text with one format per character (cells, text boxes, titles); Base is the format of empty text.</summary>
-    Public Class TextStore
+    Friend Class TextStore
         Friend Text As String = ""
         Friend Fmts As New List(Of CharFormat)
         Friend Base As CharFormat
@@ -674,7 +648,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Shape
-        Public Property Name As String
+        Friend Name As String
         Public Property Type As MsoShapeType
         Public ReadOnly Property GroupItems As New Shapes
         Friend Box As New TextBox
@@ -693,7 +667,6 @@ Namespace Global.Microsoft.Office.Interop.Excel
     End Class
 
     Public Class Shapes
-        Implements IEnumerable
         Friend ReadOnly List As New List(Of Shape)
 
         Public ReadOnly Property Count As Integer
@@ -707,10 +680,6 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 Return List(CInt(Index) - 1)
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.GetEnumerator()
-        End Function
 
         Friend Sub Read(ByVal parent As XElement, ByVal normal As CharFormat)
             For Each el As XElement In parent.Elements("shape")
@@ -732,7 +701,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
     End Class
 
     Public Class ChartObject
-        Public Property Name As String
+        Friend Name As String
         Public Property Chart As Chart
 
         Public Sub Activate()
@@ -741,7 +710,6 @@ Namespace Global.Microsoft.Office.Interop.Excel
     End Class
 
     Public Class ChartObjects
-        Implements IEnumerable
         Private ReadOnly m_list As List(Of ChartObject)
 
         Friend Sub New(ByVal list As List(Of ChartObject))
@@ -759,10 +727,6 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 Return m_list(CInt(Index) - 1)
             End Get
         End Property
-
-        Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return m_list.GetEnumerator()
-        End Function
     End Class
 
     ''' <summary>A font-only chart element (legend).</summary>
@@ -819,14 +783,13 @@ Namespace Global.Microsoft.Office.Interop.Excel
             End Get
         End Property
 
-        ''' <summary>Excel's Axes(): all axes, or the one of the given XlAxisType.</summary>
-        Public Function Axes(Optional ByVal Type As Object = Nothing) As Object
-            If Type Is Nothing Then Return AxisList
-            Return AxisList.Find(Function(a) a.Type = CInt(Type))
+        ''' <summary>Excel's Axes() without arguments: all axes of the chart.</summary>
+        Public Function Axes() As Object
+            Return AxisList
         End Function
 
         ''' <summary>A chart sheet has no embedded chart objects.</summary>
-        Public Function ChartObjects(Optional ByVal Index As Object = Nothing) As Object
+        Public Function ChartObjects() As Object
             Return New ChartObjects(New List(Of ChartObject))
         End Function
 
