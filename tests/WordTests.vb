@@ -24,6 +24,8 @@ Public Class WordTests
         End Using
     End Sub
 
+    Private Shared app As Word.Application
+
     ''' <summary>The template, the sample document (changed by edit) opened, the add-in started and its ribbon loaded.</summary>
     Private Shared Function Start(Optional ByVal edit As Func(Of String, String) = Nothing) As Word.Document
         FreshStart(welsaVan.Utility.APPNEME_WORD)
@@ -38,7 +40,7 @@ Public Class WordTests
         Directory.CreateDirectory(dir)
         Dim xml As String = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "doc.xml"))
         File.WriteAllText(Path.Combine(dir, "doc.xml"), If(edit Is Nothing, xml, edit(xml)))
-        Dim app As New Word.Application()
+        app = New Word.Application()
         app.Documents.Open(Path.Combine(dir, "doc.xml"))
         Dim addIn As New ThisAddIn(app)
         addIn.ThisAddIn_Startup()
@@ -163,7 +165,7 @@ Public Class WordTests
                                                         shown = f.Text & ":" & f.Controls.OfType(Of TextBox)().First().Text
                                                         f.Close()
                                                     End Sub))
-            Globals.ThisAddIn.Application.CommandBars.FindControl(, 750).Execute()
+            app.CommandBars.FindControl(, 750).Execute()
         End Using
         Assert.Matches("文書のプロパティ:ファイル名: doc.xml(.|\n)*月次報告書(.|\n)*山田 太郎", shown)
     End Sub
@@ -173,7 +175,7 @@ Public Class WordTests
         Dim doc As Word.Document = Start()
         Assert.Equal({"社外秘=6", "版=4", "重要=7"}, Marks(doc))
         Dim oFontchk As New FontCheck(2)
-        oFontchk.m_oDoc = Globals.ThisAddIn.Application.ActiveDocument
+        oFontchk.m_oDoc = app.ActiveDocument
         oFontchk.ClearHighlight()
         Assert.Empty(Marks(doc))
     End Sub

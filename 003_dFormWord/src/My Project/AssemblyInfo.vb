@@ -1,2 +1,0 @@
-' The tests check the add-in's start through Globals.
-<Assembly: System.Runtime.CompilerServices.InternalsVisibleTo("Tests")>
