@@ -5,18 +5,6 @@ Imports welsaVan
 ''' <summary>The settings database as Utility reads it: the template selected in HKCU and its rows.</summary>
 Public Class DataTests
 
-    ''' <summary>Runs one statement with @p0, @p1 ... on the local settings file.</summary>
-    Private Shared Sub Exec(ByVal sql As String, ByVal ParamArray values As Object())
-        Using conn As New SqlCeConnection With {.ConnectionString = "Data Source=" & LocalSettingsFile & ";"}
-            conn.Open()
-            Dim cmd As New SqlCeCommand With {.Connection = conn, .CommandText = sql}
-            For i As Integer = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
-            Next
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
     Private Shared Sub AddTemplate(ByVal t As String, ByVal name As String, ByVal fontDef As Integer, ByVal pageDef As Integer)
         Exec("insert into " & t & "SetName(CriteriaName,Select_Form,FontSizeDefine,PageSetupDefine) values(@p0,0,@p1,@p2)", name, fontDef, pageDef)
     End Sub

@@ -16,17 +16,6 @@ Public Class ExcelTests
 
     Private Shared m_App As Excel.Application
 
-    Private Shared Sub Exec(ByVal sql As String, ByVal ParamArray values As Object())
-        Using conn As New SqlCeConnection With {.ConnectionString = "Data Source=" & LocalSettingsFile & ";"}
-            conn.Open()
-            Dim cmd As New SqlCeCommand With {.Connection = conn, .CommandText = sql}
-            For i As Integer = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
-            Next
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
     ''' <summary>Settings, template and page row (margins cm: top/bottom, left/right, header/footer), the book, the add-in's start.</summary>
     Private Shared Function Start(Optional ByVal fontDef As Integer = 0, Optional ByVal pageDef As Integer = 0, Optional ByVal paper As Integer = 9, Optional ByVal orientation As Integer = 1,
                                   Optional ByVal tb As Object = 1.5, Optional ByVal lr As Object = 1.5, Optional ByVal hf As Object = 0.5) As Excel.Workbook

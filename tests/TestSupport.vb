@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Data.SqlServerCe
 Imports System.Reflection
 Imports Microsoft.Win32
 
@@ -15,6 +16,18 @@ Public Module TestSupport
             Return Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "lorroVan", "welsaVan Pro", "settings.sdf")
         End Get
     End Property
+
+    ''' <summary>Runs one statement with @p0, @p1 ... on the local settings file.</summary>
+    Public Sub Exec(ByVal sql As String, ByVal ParamArray values As Object())
+        Using conn As New SqlCeConnection With {.ConnectionString = "Data Source=" & LocalSettingsFile & ";"}
+            conn.Open()
+            Dim cmd As New SqlCeCommand With {.Connection = conn, .CommandText = sql}
+            For i As Integer = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
+            Next
+            cmd.ExecuteNonQuery()
+        End Using
+    End Sub
 
     ''' <summary>Empty local settings file and no user choices, as on a new machine; then Utility's start.</summary>
     Public Sub FreshStart(ByVal appName As String)

@@ -13,17 +13,6 @@ Imports Word = Microsoft.Office.Interop.Word
 ''' </summary>
 Public Class WordTests
 
-    Private Shared Sub Exec(ByVal sql As String, ByVal ParamArray values As Object())
-        Using conn As New SqlCeConnection With {.ConnectionString = "Data Source=" & LocalSettingsFile & ";"}
-            conn.Open()
-            Dim cmd As New SqlCeCommand With {.Connection = conn, .CommandText = sql}
-            For i As Integer = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
     Private Shared app As Word.Application
 
     ''' <summary>The template, the sample document (changed by edit) opened, the add-in started and its ribbon loaded.</summary>
