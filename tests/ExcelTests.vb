@@ -84,7 +84,7 @@ Public Class ExcelTests
             Call New FontCheck(2).FontCheckControl()
             Assert.Contains("対象のブックは変更されています。", d.Seen(0))
             Assert.Equal("名前を付けて保存", d.Seen(2))
-            Assert.Matches("27 箇所の違反(.|\n)*場所\t： 右ヘッダ(.|\n)*Arial， ＭＳ ゴシック", d.Seen(4))
+            Assert.Matches("24 箇所の違反(.|\n)*場所\t： 右ヘッダ(.|\n)*Arial， ＭＳ ゴシック", d.Seen(4))
         End Using
         Assert.Equal("ﾌｫﾝﾄﾁｪｯｸ_社内標準 ～ book.xml", book.Name)
         book.Save()
@@ -128,14 +128,12 @@ Public Class ExcelTests
         Assert.Equal(2, book.ActiveSheet.Index)
     End Sub
 
-    <Fact>
-    Public Sub FontChk2Btn_ListsTheBooksFontsAndRecoloursTheChosenOne()
-        Dim book As Excel.Workbook = Start()
-        Dim fonts As New List(Of String)
+    ''' <summary>FontChk2Btn's run: lists the book's fonts into fonts, picks one, recolours it silver (ColorIndex 15).</summary>
+    Private Shared Sub ListAndRecolour(ByVal fontName As String, ByVal fonts As List(Of String))
         Dim choose As New Action(Of Form)(Sub(f)
                                               Dim g As DataGridView = Grid(f, "DataGridView1")
                                               fonts.AddRange(g.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).Value)))
-                                              g.Rows(fonts.IndexOf("Arial")).Selected = True
+                                              g.Rows(fonts.IndexOf(fontName)).Selected = True
                                               Raise(f.Controls.Find("cmbColor", True)(0), "OnClick", EventArgs.Empty)
                                           End Sub)
         Dim silver As New Action(Of Form)(Sub(f) CType(f.Controls.Find("ColorPanel", True)(0).Controls(14), Button).PerformClick())
@@ -143,6 +141,13 @@ Public Class ExcelTests
             Call New FontchkExcel().FontchkExcelControl()
             Assert.Equal("フォントチェック 終了", d.Seen(8))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub FontChk2Btn_ListsTheBooksFontsAndRecoloursTheChosenOne()
+        Dim book As Excel.Workbook = Start()
+        Dim fonts As New List(Of String)
+        ListAndRecolour("Arial", fonts)
         Assert.Equal({"Arial", "ＭＳ ゴシック", "ＭＳ 明朝", "ＭＳ Ｐゴシック"}, fonts.OrderBy(Function(s) s, StringComparer.Ordinal))
         Assert.Equal(15, Ribbon.ColorNotbl(Array.IndexOf(Ribbon.Fontnametbl, "Arial")))
         book.Save()
@@ -151,6 +156,18 @@ Public Class ExcelTests
         Assert.Equal(15, saved.Sheets(1).Cells(3, 1).Font.ColorIndex)
         Assert.Equal(15, saved.Sheets(4).Legend.Font.ColorIndex)
         Assert.Equal("&""Arial""&KC0C0C0&8&D", saved.Sheets(1).PageSetup.RightHeader)
+    End Sub
+
+    <Fact>
+    Public Sub FontChk2Btn_ListsAndRecoloursAFontUsedOnlyInAFooter()
+        Dim book As Excel.Workbook = Start()
+        book.Sheets(2).PageSetup.CenterFooter = "&""Verdana""&10社外秘"
+        book.Save()
+        Dim fonts As New List(Of String)
+        ListAndRecolour("Verdana", fonts)
+        Assert.Contains("Verdana", fonts)
+        book.Save()
+        Assert.Equal("&""Verdana""&KC0C0C0&10社外秘", Reopen(book).Sheets(2).PageSetup.CenterFooter)
     End Sub
 
     <Fact>
@@ -214,7 +231,8 @@ Public Class ExcelTests
     <InlineData("abc&""Arial""xyz", "フォント,xyz,Arial,11")>
     <InlineData("&8小さい", "サイズ,小さい,ＭＳ Ｐゴシック,8")>
     <InlineData("&KFF0000赤", "色,赤,ＭＳ Ｐゴシック,11")>
-    <InlineData("&""Arial""&D", "フォント,,Arial,11|フォント,&[日付],Arial,11")>
+    <InlineData("&""Arial""&D", "フォント,&[日付],Arial,11")>
+    <InlineData("&KFF0000&K000000社外秘", "")>
     Public Sub FontCheckHF_ParsesHeaderCodesIntoRuns(ByVal header As String, ByVal expected As String)
         Dim book As Excel.Workbook = Start()
         book.Sheets(2).PageSetup.LeftHeader = header

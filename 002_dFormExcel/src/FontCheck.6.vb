@@ -11,8 +11,9 @@ Partial Public Class FontCheck
     ''' </summary>
     ''' <param name="strHF">シート名、列名のフッター、ヘッダーのデータ</param>
     ''' <param name="strHFname">シート名、列名</param>
+    ''' <param name="Dic">使用フォントリストの格納先</param>
     ''' <returns>戻り値</returns>
-    Private Function checkHF(ByVal strHF As Object, ByVal strHFname As String) As Boolean
+    Private Function checkHF(ByVal strHF As Object, ByVal strHFname As String, ByRef Dic As Dictionary(Of String, String)) As Boolean
         Dim chekerr As Integer = 0
         Dim flg As Boolean = True
         Dim sts As Boolean = True
@@ -263,7 +264,7 @@ Partial Public Class FontCheck
 
                         ' The text between the end of the previous code and the start of this one
                         ' is recorded with the saved pre-code state. When two codes are adjacent,
-                        ' the recorded text has zero length.
+                        ' the recorded text has zero length, and the check below skips it.
                         i = nLen
                         nLen = fontList.FirstIndex + 1
                         '&B～&B　間の文字列抽出
@@ -328,8 +329,8 @@ Partial Public Class FontCheck
                 'チェック実行。
 
                 For idx = 0 To UBound(HFFontName)
-                    ' Picture placeholders carry no font and are skipped.
-                    If HFFontName(idx) = "&G" Then
+                    ' Picture placeholders and pieces with no characters carry no font and are skipped.
+                    If HFFontName(idx) = "&G" OrElse HFFontName(idx) = "" Then
                         Continue For
                     End If
 

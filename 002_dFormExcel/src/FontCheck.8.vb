@@ -50,12 +50,12 @@ Partial Public Class FontCheck
 
             Else
                 'フォントの確認 - ParentSheet
-                If checkHF(xlParentSheet.LeftHeader, "左ヘッダ") = False Then Exit Try
-                If checkHF(xlParentSheet.CenterHeader, "中央ヘッダ") = False Then Exit Try
-                If checkHF(xlParentSheet.RightHeader, "右ヘッダ") = False Then Exit Try
-                If checkHF(xlParentSheet.LeftFooter, "左フッタ") = False Then Exit Try
-                If checkHF(xlParentSheet.CenterFooter, "中央フッタ") = False Then Exit Try
-                If checkHF(xlParentSheet.RightFooter, "右フッタ") = False Then Exit Try
+                If checkHF(xlParentSheet.LeftHeader, "左ヘッダ", DIC) = False Then Exit Try
+                If checkHF(xlParentSheet.CenterHeader, "中央ヘッダ", DIC) = False Then Exit Try
+                If checkHF(xlParentSheet.RightHeader, "右ヘッダ", DIC) = False Then Exit Try
+                If checkHF(xlParentSheet.LeftFooter, "左フッタ", DIC) = False Then Exit Try
+                If checkHF(xlParentSheet.CenterFooter, "中央フッタ", DIC) = False Then Exit Try
+                If checkHF(xlParentSheet.RightFooter, "右フッタ", DIC) = False Then Exit Try
             End If
 
             '初期化

@@ -361,11 +361,14 @@ Namespace Global.Microsoft.Office.Interop.Excel
             End Get
         End Property
 
+        ''' <summary>The cell's text; a cell the sheet lacks reads as blank and joins the sheet only when its font is set.</summary>
         Private ReadOnly Property Store As TextStore
             Get
-                Dim k As Long = Worksheet.Key(m_r1, m_c1)
-                If Not m_sheet.CellMap.ContainsKey(k) Then m_sheet.CellMap(k) = New TextStore With {.Base = m_sheet.Parent.Normal.Clone()}
-                Return m_sheet.CellMap(k)
+                Dim k As Long = Worksheet.Key(m_r1, m_c1), ts As TextStore = Nothing
+                If m_sheet.CellMap.TryGetValue(k, ts) Then Return ts
+                ts = New TextStore With {.Base = m_sheet.Parent.Normal.Clone()}
+                ts.Written = Sub() If Not m_sheet.CellMap.ContainsKey(k) Then m_sheet.CellMap(k) = ts
+                Return ts
             End Get
         End Property
 
@@ -470,12 +473,14 @@ Namespace Global.Microsoft.Office.Interop.Excel
         Friend Text As String = ""
         Friend Fmts As New List(Of CharFormat)
         Friend Base As CharFormat
+        ''' <summary>Called when a format of this text is set.</summary>
+        Friend Written As Action
 
         Friend Function Characters(Optional ByVal start As Integer = 1, Optional ByVal length As Integer = -1) As Characters
             If length < 0 Then length = Text.Length - start + 1
             start = Math.Max(1, Math.Min(start, Text.Length + 1)) : length = Math.Max(0, Math.Min(length, Text.Length - start + 1))
             Dim list As List(Of CharFormat) = If(length > 0, Fmts.GetRange(start - 1, length), New List(Of CharFormat) From {If(Text = "", Base, Fmts(Math.Min(start, Text.Length) - 1))})
-            Return New Characters With {.Text = Text.Substring(start - 1, length), .Font = New Font(list)}
+            Return New Characters With {.Text = Text.Substring(start - 1, length), .Font = New Font(list) With {.Written = Written}}
         End Function
 
         ''' <summary>Runs from r children, or the element's own text, over the element's format.</summary>
@@ -520,8 +525,15 @@ Namespace Global.Microsoft.Office.Interop.Excel
             "9999FF 993366 FFFFCC CCFFFF 660066 FF8080 0066CC CCCCFF 000080 FF00FF FFFF00 00FFFF 800080 800000 008080 0000FF 00CCFF CCFFFF CCFFCC FFFF99 " &
             "99CCFF FF99CC CC99FF FFCC99 3366FF 33CCCC 99CC00 FFCC00 FF9900 FF6600 666699 969696 003366 339966 003300 333300 993300 993366 333399 333333").Split(" "c)
 
+        Friend Written As Action
+
         Friend Sub New(ByVal fmts As List(Of CharFormat))
             m_fmts = fmts
+        End Sub
+
+        Private Sub SetAll(ByVal change As Action(Of CharFormat))
+            m_fmts.ForEach(change)
+            If Written IsNot Nothing Then Written()
         End Sub
 
         ''' <summary>"RRGGBB" to Excel's colour number (red in the low byte).</summary>
@@ -539,7 +551,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 Return m_fmts(0).Name
             End Get
             Set(ByVal value As String)
-                m_fmts.ForEach(Sub(f) f.Name = value)
+                SetAll(Sub(f) f.Name = value)
             End Set
         End Property
 
@@ -548,7 +560,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 Return m_fmts(0).Size
             End Get
             Set(ByVal value As Double)
-                m_fmts.ForEach(Sub(f) f.Size = value)
+                SetAll(Sub(f) f.Size = value)
             End Set
         End Property
 
@@ -557,7 +569,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 Return m_fmts(0).Color
             End Get
             Set(ByVal value As Integer)
-                m_fmts.ForEach(Sub(f) f.Color = value)
+                SetAll(Sub(f) f.Color = value)
             End Set
         End Property
 
@@ -576,7 +588,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 Return m_fmts(0).Bold
             End Get
             Set(ByVal value As Boolean)
-                m_fmts.ForEach(Sub(f) f.Bold = value)
+                SetAll(Sub(f) f.Bold = value)
             End Set
         End Property
 
@@ -585,7 +597,7 @@ Namespace Global.Microsoft.Office.Interop.Excel
                 Return m_fmts(0).Italic
             End Get
             Set(ByVal value As Boolean)
-                m_fmts.ForEach(Sub(f) f.Italic = value)
+                SetAll(Sub(f) f.Italic = value)
             End Set
         End Property
     End Class
