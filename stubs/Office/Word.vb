@@ -346,8 +346,19 @@ Namespace Global.Microsoft.Office.Interop.Word
     End Class
 
     Public Class HeaderFooter
-        Friend Story As Story
-        Public ReadOnly Property Shapes As New Items(Of Shape)
+        Friend Story As Story, Doc As Document
+        ''' <summary>This header's or footer's own text boxes.</summary>
+        Friend ReadOnly Boxes As New List(Of Shape)
+        ''' <summary>As in Word: the text boxes of all the document's headers and footers.</summary>
+        Public ReadOnly Property Shapes As Items(Of Shape)
+            Get
+                Dim all As New Items(Of Shape)
+                For Each s As Section In Doc.Sections
+                    all.List.AddRange(s.Header.Boxes) : all.List.AddRange(s.Footer.Boxes)
+                Next
+                Return all
+            End Get
+        End Property
     End Class
 
     Public Class Section
@@ -359,6 +370,7 @@ Namespace Global.Microsoft.Office.Interop.Word
         Friend Sub New(ByVal doc As Document, ByVal index As Integer)
             m_Doc = doc
             Me.Index = index
+            Header.Doc = doc : Footer.Doc = doc
         End Sub
         Public ReadOnly Property Headers(ByVal index As WdHeaderFooterIndex) As HeaderFooter
             Get
@@ -432,7 +444,7 @@ Namespace Global.Microsoft.Office.Interop.Word
                     For Each tb As XElement In xh.<textbox>
                         Dim ts As New Story With {.Doc = d, .Type = WdStoryType.wdTextFrameStory}
                         ReadParas(tb.<p>, ts)
-                        hf.Shapes.List.Add(New Shape(ts))
+                        hf.Boxes.Add(New Shape(ts))
                     Next
                     If hf Is s.Header Then
                         If lastHeader IsNot Nothing Then lastHeader.Next = hf.Story
@@ -480,7 +492,7 @@ Namespace Global.Microsoft.Office.Interop.Word
                 For Each hf As HeaderFooter In {s.Header, s.Footer}
                     If hf.Story Is Nothing Then Continue For
                     Dim xh As New XElement(If(hf Is s.Header, "header", "footer"), WriteParas(hf.Story.All()))
-                    For Each sh As Shape In hf.Shapes
+                    For Each sh As Shape In hf.Boxes
                         xh.Add(New XElement("textbox", WriteParas(sh.TextFrame.TextRange)))
                     Next
                     xs.Add(xh)
