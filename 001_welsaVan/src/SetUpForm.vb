@@ -788,11 +788,12 @@ Public Class SetUpForm
     ''' The grid hides its own vertical bar when all rows fit. This handler moves it back to the
     ''' right edge, 2 pixels shorter than the client area, and shows it again. A client height of
     ''' 164 gives a 162-pixel bar. Show raises this event once more with Visible True, which does
-    ''' nothing, so there is no loop.
+    ''' nothing. Mono's grid hides the bar again on each repaint, and showing it repaints the grid,
+    ''' so under Mono the bar is left hidden; re-showing it there would repaint without end.
     ''' </summary>
     Private Sub vsBar_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         'Visibleが変更された時
-        If vsBar.Visible = False Then
+        If vsBar.Visible = False AndAlso Type.GetType("Mono.Runtime") Is Nothing Then
             Dim space As Integer = 2
 
             'VScrollBerの位置と大きさを設定
