@@ -77,6 +77,27 @@ Public Class ExcelTests
     End Sub
 
     <Fact>
+    Public Sub FontChkBtn_AsksToWrapAlsoWhenTheLastSheetIsSkipped()
+        Dim book As Excel.Workbook = Start()
+        book.Sheets(4).Visible = Excel.XlSheetVisibility.xlSheetHidden
+        book.Sheets(2).Select()
+        Using d As New DialogAnswerer("No", "No", "No")
+            Call New FontCheck(1).FontCheckControl()
+            Assert.Equal(3, d.Seen.Count)
+            Assert.Contains("最終シートまで検索しました。", d.Seen(2))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AllFontChkBtn_DoesNotRunWithoutACopy()
+        Start()
+        Using d As New DialogAnswerer("No")
+            Call New FontCheck(2).FontCheckControl()
+            Assert.Equal(1, d.Seen.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AllFontChkBtn_SavesACopyAndMarksViolationsByKind()
         Dim book As Excel.Workbook = Start()
         book.Sheets(3).Visible = Excel.XlSheetVisibility.xlSheetVisible
@@ -162,10 +183,12 @@ Public Class ExcelTests
     Public Sub FontChk2Btn_ListsAndRecoloursAFontUsedOnlyInAFooter()
         Dim book As Excel.Workbook = Start()
         book.Sheets(2).PageSetup.CenterFooter = "&""Verdana""&10社外秘"
+        book.Sheets(2).PageSetup.LeftFooter = "&""+mn-ea""社内"
         book.Save()
         Dim fonts As New List(Of String)
         ListAndRecolour("Verdana", fonts)
         Assert.Contains("Verdana", fonts)
+        Assert.DoesNotContain("+mn-ea", fonts)
         book.Save()
         Assert.Equal("&""Verdana""&KC0C0C0&10社外秘", Reopen(book).Sheets(2).PageSetup.CenterFooter)
     End Sub

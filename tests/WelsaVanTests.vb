@@ -173,6 +173,35 @@ Public Class WelsaVanTests
     End Sub
 
 #Region "helpers"
+    ''' <summary>A report with no maximum moves the bar; on cancel the dialog stays until the worker has stopped.</summary>
+    <Fact>
+    Public Sub ProgressDialogTakesShortReportsAndWaitsForTheWorkerOnCancel()
+        Dim stopped As Boolean, shown As Integer = -1
+        Dim work As New ComponentModel.DoWorkEventHandler(
+            Sub(s, e)
+                Dim bw As ComponentModel.BackgroundWorker = CType(s, ComponentModel.BackgroundWorker)
+                bw.ReportProgress(0, "B:4")
+                bw.ReportProgress(3, "B")
+                Do Until bw.CancellationPending
+                    Threading.Thread.Sleep(20)
+                Loop
+                Threading.Thread.Sleep(300)
+                stopped = True
+                e.Cancel = True
+            End Sub)
+        Using d As New ProgressDialog("進捗", work), t As New Timer With {.Interval = 500}
+            AddHandler t.Tick, Sub()
+                                   t.Stop()
+                                   shown = Ctl(Of ProgressBar)(d, "PB_Book").Value
+                                   d.btnCancel.PerformClick()
+                               End Sub
+            t.Start()
+            Assert.Equal(DialogResult.Cancel, d.ShowDialog())
+        End Using
+        Assert.Equal(3, shown)
+        Assert.True(stopped)
+    End Sub
+
     Private Shared Function Template(ByVal name As String, Optional ByVal file As String = Nothing) As Integer
         Return Insert(If(file, LocalSettingsFile), "insert into xlSetName(CriteriaName,Select_Form,FontSizeDefine,PageSetupDefine) values(@p0,0,0,0)", name)
     End Function

@@ -43,9 +43,14 @@ Public Class WordTests
         Return XDocument.Load(doc.FullName).Descendants("r").Where(Function(r) r.@highlight IsNot Nothing).Select(Function(r) r.Value & "=" & r.@highlight).ToArray()
     End Function
 
+    ''' <summary>The title 月次報告書 in one font, 報告書 below the template's at-least 12pt.</summary>
+    Private Shared Function MixedSizes(ByVal xml As String) As String
+        Return xml.Replace("<r font=""ＭＳ ゴシック"" size=""14"" color=""255"">月次報告書</r>", "<r font=""ＭＳ ゴシック"" size=""14"" color=""255"">月次</r><r font=""ＭＳ ゴシック"" size=""10"" color=""255"">報告書</r>")
+    End Function
+
     <Fact>
     Public Sub FontChkBtn_GoesOnFromTheSelectionAndWrapsToTheTop()
-        Dim doc As Word.Document = Start()
+        Dim doc As Word.Document = Start(AddressOf MixedSizes)
         Dim last As Integer = doc.Range().End - 1
         doc.Range(last, last).Select()
         Using a As New DialogAnswerer("Yes", "Yes", "Yes", "Yes", "No")
@@ -54,24 +59,35 @@ Public Class WordTests
             Assert.Matches("場所 : ヘッダー・フッター内テキストボックス(.|\n)*：フォント(.|\n)*：v", a.Seen(0))
             Assert.Matches("：サイズ(.|\n)*：版", a.Seen(2))
             Assert.Contains("文章の先頭に戻りフォントチェックを続けますか？", a.Seen(3))
-            Assert.Matches("場所 : 本文(.|\n)*：P", a.Seen(4))
+            Assert.Matches("場所 : 本文(.|\n)*：サイズ(.|\n)*：報", a.Seen(4))
         End Using
-        Assert.Equal("P", doc.ActiveWindow.Selection.Range.Text)
+        Assert.Equal("報", doc.ActiveWindow.Selection.Range.Text)
     End Sub
 
     <Fact>
     Public Sub AllFontChkBtn_SavesCopiesAndHighlightsEachKind()
-        Dim doc As Word.Document = Start()
+        Dim doc As Word.Document = Start(AddressOf MixedSizes)
         doc.Saved = False
         Using a As New DialogAnswerer("Yes", "Yes", "Save", "OK")
             Call New FontCheck(2).FontCheckControl()
             Assert.Contains("今すぐ保存して実行しますか？", a.Seen(0))
-            Assert.Contains("15 箇所の違反", a.Seen(3))
+            Assert.Contains("18 箇所の違反", a.Seen(3))
             Assert.Contains("違反フォントは以下のとおりです。" & vbCrLf & ChrW(12288) & "Arial", a.Seen(3))
         End Using
         Assert.Equal("ﾌｫﾝﾄﾁｪｯｸ_社内標準 ～ doc.xml", doc.Name)
         ' pink font, yellow size, turquoise colour, bright green field; 社外秘 and 重要 were marked before
-        Assert.Equal({"社外秘=6", "v1=5", "版=7", "PC=5", "重要=7", "12/15=4", "第二章=3", "注記=7"}, Marks(doc))
+        Assert.Equal({"社外秘=6", "v1=5", "版=7", "報告書=7", "PC=5", "重要=7", "12/15=4", "第二章=3", "注記=7"}, Marks(doc))
+    End Sub
+
+    <Fact>
+    Public Sub AllFontChkBtn_DoesNotRunWithoutACopy()
+        Dim doc As Word.Document = Start()
+        doc.Saved = False
+        Using a As New DialogAnswerer("Yes", "No")
+            Call New FontCheck(2).FontCheckControl()
+            Assert.Equal(2, a.Seen.Count)
+        End Using
+        Assert.Equal({"社外秘=6", "版=4", "重要=7"}, Marks(doc))
     End Sub
 
     <Fact>
@@ -127,6 +143,16 @@ Public Class WordTests
         Assert.Equal({"Arial", "ＭＳ ゴシック", "ＭＳ 明朝", "Times New Roman"}, Ribbon.Fontnametbl.Take(Ribbon.DGridCount))
         Assert.Equal({True, True, False, False}, Ribbon.ChecBox.Take(4))
         Assert.Equal({6, 3}, Ribbon.ColorNotbl.Take(2))
+    End Sub
+
+    <Fact>
+    Public Sub FontChk2Btn_ListsThemeFontsUnderTheNameTheyAreHighlightedBy()
+        Dim doc As Word.Document = Start(Function(x) x.Replace("font=""ＭＳ 明朝"" size=""10.5"">作成日", "font=""+mn-ea"" size=""10.5"">作成日").Replace("font=""Arial"" size=""9"">v1", "font=""+mj-ea"" size=""9"">v1"))
+        Using a As New DialogAnswerer("Yes", Pick("ＭＳ Ｐゴシック"), Colour(6), "実行", "Yes", "Save", "Yes", "OK")
+            Call New FontchkWord().FontchkWordControl()
+            Assert.Equal("フォントチェック 終了", a.Seen.Last())
+        End Using
+        Assert.Equal({"社外秘=6", "v1=6", "版=4", "重要=7", "作成日：=6"}, Marks(doc))
     End Sub
 
     <Theory>

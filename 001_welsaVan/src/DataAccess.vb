@@ -75,6 +75,8 @@ Friend Class DataAccess
 
             ' The message is shown before rethrowing, so the caller still receives the failure.
             MessageBox.Show("DataAcces 73 " & exp.Message)
+            SqlCeConn.Dispose()
+            SqlCeCmd.Dispose()
             Throw exp
 
         Finally

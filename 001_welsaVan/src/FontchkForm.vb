@@ -22,6 +22,7 @@ Public Class FontchkForm
                     ColorData = oCColor.m_Data
                     modFlg = True
                 Else
+                    oCColor.Dispose()
                     Exit Sub
                 End If
                 oCColor.Dispose()
@@ -32,6 +33,7 @@ Public Class FontchkForm
                     ColorData = oHColor.m_Data
                     modFlg = True
                 Else
+                    oHColor.Dispose()
                     Exit Sub
                 End If
                 oHColor.Dispose()

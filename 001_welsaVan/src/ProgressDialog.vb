@@ -53,16 +53,19 @@ Public Class ProgressDialog
             Me.ShowInTaskbar = False
             Me.StartPosition = FormStartPosition.CenterParent
             ' With no control box, the cancel button is the only way to stop the run, and
-            ' CancelButton maps Esc to it as well.
+            ' CancelButton maps Esc to it as well. Setting it gives the button the Cancel result,
+            ' which would close the dialog at once, so the button gets none: the dialog closes
+            ' when the worker has stopped.
             Me.ControlBox = False
             Me.CancelButton = btnCancel
+            Me.btnCancel.DialogResult = Windows.Forms.DialogResult.None
 
             '初期化
             Me.messageLabel.Text = String.Empty
             Me.PB_Book.Minimum = 0
-            ' The argument must be the whole-run total as integer text; it is also passed to the
-            ' worker.
-            Me.PB_Book.Maximum = Integer.Parse(argument.ToString())
+            ' The argument is the whole-run total as a number or integer text, or Nothing for 0; it
+            ' is also passed to the worker.
+            Me.PB_Book.Maximum = CInt(argument)
             Me.PB_Book.Value = 0
             Me.PB_Sheet.Minimum = 0
             ' The sheet and cell bars stay at zero until the first "S" or "C" report sets a
@@ -137,8 +140,8 @@ Public Class ProgressDialog
             ProgressGrpArr = Split(state, ":")
             Select Case (UBound(ProgressGrpArr))
                 Case 0
+                    ' A report with no maximum, or with no state at all, keeps the current one.
                     MaxStr = ProgressGrpArr(0)   'ブック-総シート数
-                    MaxInt = CType(ProgressGrpArr(1), Integer)
                 Case 1
                     MaxStr = ProgressGrpArr(0)
                     MaxInt = CType(ProgressGrpArr(1), Integer)

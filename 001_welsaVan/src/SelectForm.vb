@@ -52,6 +52,7 @@ Public Class SelectForm
             MessageBox.Show("SelectForm  162 " + ex.Message)
             Throw ex
         Finally
+            concedb.Close()
             ds = Nothing : objData = Nothing : concedb = Nothing
 
         End Try
@@ -98,6 +99,7 @@ Public Class SelectForm
             MessageBox.Show("SelectForm  271 " + ex.Message)
             Throw ex
         Finally
+            If cmd.Connection IsNot Nothing Then objData.CloseConnection(cmd)
             cmd = Nothing : objData = Nothing
         End Try
     End Sub

@@ -604,6 +604,10 @@ Public Class SetUpForm
             'FormをDataGridView1から取得
             '-----------------------------------------------------------
             Form = CType(Me.DataGridView1(1, idx).Value & TITLE_FORM_COP_CONFIRM, String)
+            If Form.Length > NAME_MAX_LENGTH Then
+                MessageBox.Show(MSG_FORM_LIMIT, MSG_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                Exit Sub
+            End If
 
             '-----------------------------------------------------------
             '　二重登録チェック
@@ -676,6 +680,7 @@ Public Class SetUpForm
             Throw ex
         Finally
             sql = Nothing
+            If cmd.Connection IsNot Nothing Then db.CloseConnection(cmd)
             cmd = Nothing
             db = Nothing
         End Try
@@ -954,6 +959,7 @@ Public Class SetUpForm
             ds = Nothing
             sql = Nothing
             db = Nothing
+            newconn.Close()
             newconn = Nothing
         End Try
     End Sub

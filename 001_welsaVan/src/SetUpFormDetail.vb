@@ -495,6 +495,7 @@ Public Class SetUpFormDetail
             _dataSet = Nothing
             _strBuilder = Nothing
             _dB = Nothing
+            _dbConnect.Close()
             _dbConnect = Nothing
         End Try
     End Sub
@@ -645,6 +646,7 @@ Public Class SetUpFormDetail
             MessageBox.Show("SetUpFormDetail　702　エラー")
             Throw ex
         Finally
+            If _tmpCmd.Connection IsNot Nothing Then _dB.CloseConnection(_tmpCmd)
             _tmpCmd = Nothing
             _dB = Nothing
         End Try
@@ -1331,6 +1333,7 @@ Public Class SetUpFormDetail
             _dataSet = Nothing
             _strBuilder = Nothing
             _dB = Nothing
+            _dbConnect.Close()
             _dbConnect = Nothing
         End Try
     End Sub

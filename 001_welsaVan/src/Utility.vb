@@ -613,6 +613,7 @@ Public Class Utility
       Throw ex
     Finally
       sqlBuilder = Nothing
+      ConnectionSQLCE.Close()
       ConnectionSQLCE = Nothing
       sqlCE = Nothing
     End Try
@@ -650,6 +651,7 @@ Public Class Utility
       Throw ex
     Finally
       sqlBuilder = Nothing
+      ConnectionSQLCE.Close()
       ConnectionSQLCE = Nothing
       sqlCE = Nothing
     End Try
@@ -723,6 +725,7 @@ Public Class Utility
     Finally
       datareader = Nothing
       sqlBuilder = Nothing
+      If sqlCommand.Connection IsNot Nothing Then sqlCE.CloseConnection(sqlCommand)
       sqlCommand = Nothing
       sqlCE = Nothing
     End Try

@@ -165,7 +165,9 @@ Partial Public Class FontCheck
             'ここでドキュメントの複製を作成し
             '処理を行う
             '-------------------------------------------------------------------------
-            SaveDocument(1)
+            ' With no copy saved (declined or cancelled) the check does not run, so the original
+            ' book is never coloured.
+            If False = SaveDocument(1) Then Exit Function
             '-------------------------------------------------------------------------
             m_yesno = MsgBox(MSG_FONTCHK_ALL_CONFIRM, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)
             ' On "No" the function exits early, and the Finally block still returns ERR_NOMAL.
@@ -366,7 +368,8 @@ Partial Public Class FontCheck
         FontCheckBatchAtSheet = True
 
         ' Any COM error on a cell is skipped and the loop goes on with the next statement. An
-        ' error therefore never sets the result to False; only a cancellation does.
+        ' error therefore never sets the result to False; only a cancellation does. Ret is reset
+        ' before each check, so a failed check never reuses the previous cell's result.
         On Error Resume Next
         Dim Ret As Integer                     'エラー
         Dim j As Integer                       'カウンター
@@ -391,7 +394,7 @@ Partial Public Class FontCheck
             If .MergeCells Then
                 ' A merged last cell widens the scan by its column count. For example, a last cell
                 ' in column 5 merged over 3 columns gives endCol 8.
-                endCol = endCol + .Columns.Count()
+                endCol = endCol + .MergeArea.Columns.Count()
             End If
         End With
 
@@ -423,6 +426,7 @@ Partial Public Class FontCheck
                             Case 0  ' チェック可否
                                 ' ◆正規表現チェック
 
+                                Ret = ERR_NOMAL
                                 Ret = FontCheckDBCollation(ichi)
 
                                 If Ret <> ERR_NOMAL Then
@@ -449,6 +453,7 @@ Partial Public Class FontCheck
                                 Select Case m_FontchkList
                                     Case 0  ' チェック可否
                                         ' ◆正規表現チェック
+                                        Ret = ERR_NOMAL
                                         Ret = FontCheckDBCollation(characters)
 
                                         ' エラー扱いのフォントは、ハイライト表示

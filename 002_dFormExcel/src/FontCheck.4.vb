@@ -258,6 +258,7 @@ Partial Public Class FontCheck : Implements IDisposable
                 End If
             End If
         Catch ex As Exception
+            Throw ex
         End Try
     End Sub
 

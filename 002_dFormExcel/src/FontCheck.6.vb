@@ -359,7 +359,7 @@ Partial Public Class FontCheck
                             End If
                         ElseIf m_FontchkList = 1 Then  '使用フォントリスト出し
                             Dim fn As String = FontName(idx)
-                            If Trim(BaseName) = "+mn-lt" OrElse Trim(BaseName) = "+mj-ea" OrElse Trim(BaseName) = "+mn-ea" Then
+                            If Trim(fn) = "+mn-lt" OrElse Trim(fn) = "+mj-ea" OrElse Trim(fn) = "+mn-ea" Then
                                 fn = "ＭＳ Ｐゴシック"
                             End If
 
@@ -388,7 +388,7 @@ Partial Public Class FontCheck
                             End If
                         ElseIf m_FontchkList = 1 Then  '使用フォントリスト出し
                             Dim fn As String = FontName(idx)
-                            If Trim(BaseName) = "+mn-lt" OrElse Trim(BaseName) = "+mj-ea" OrElse Trim(BaseName) = "+mn-ea" Then
+                            If Trim(fn) = "+mn-lt" OrElse Trim(fn) = "+mj-ea" OrElse Trim(fn) = "+mn-ea" Then
                                 fn = "ＭＳ Ｐゴシック"
                             End If
 

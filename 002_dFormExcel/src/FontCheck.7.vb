@@ -133,9 +133,9 @@ JAMP1:
                 Loop
 
                 If 0 <= IndexFont Then
-                    ' The next match is searched for past the colour code placed at IndexFont, so
-                    ' each occurrence of the font gets its own colour.
-                    index = strstr.IndexOf(fontname, IndexFont + 8)
+                    ' The next match is searched for from the next font code, past any colour code
+                    ' placed before it, so each occurrence of the font gets its own colour.
+                    index = strstr.IndexOf(fontname, IndexFont)
                     kagion = strstr.IndexOf("""", index + Len(fontname))
                 Else
                     index = -1

@@ -274,7 +274,7 @@ Partial Public Class FontCheck
                     ' lets the sheet be checked.
                     Case 1
                         ' 保護されていないので次へ
-                        Continue For
+                        GoTo NextSheet
                     Case 2
                         ' 保護されている。
                         Exit For
@@ -282,7 +282,7 @@ Partial Public Class FontCheck
 
                 ' 非表示シートスキップ
                 If IsVisible(iXlSheet) = False Then
-                    Continue For
+                    GoTo NextSheet
                 End If
 
                 ' The sheet is selected before it is checked so that later Select calls on its
@@ -314,6 +314,8 @@ Partial Public Class FontCheck
                     Exit For
                 End If
 
+NextSheet:
+                ' A skipped last sheet comes here too, so the wrap prompt is always asked there.
                 '最終シートの時
                 If iSheetCnt = iRow Then
                     m_yesno = MsgBox("最終シートまで検索しました。" + vbCr + "先頭のシートから検索しますか？", _

@@ -228,7 +228,8 @@ Public Class PagechkExcel
             MessageBox.Show("ページ設定一覧 250 エラー " + ex.Message)
             Throw ex
         Finally
-
+            ' The form is released once it has been shown and closed.
+            PageForm.Dispose()
 
         End Try
 

@@ -284,8 +284,10 @@ Imports welsaVan
     '*****************************************************************************
     Public Function LoadImage(ByVal imageName As String) As System.Drawing.Bitmap
         ' imageName is not used, so every control gets the same icon. Each call returns a new
-        ' Bitmap copy.
-        Return New System.Drawing.Bitmap(My.Resources.welsaVan.ToBitmap)
+        ' Bitmap copy; the bitmap it is copied from is released.
+        Using icon As System.Drawing.Bitmap = My.Resources.welsaVan.ToBitmap
+            Return New System.Drawing.Bitmap(icon)
+        End Using
     End Function
 
     '*****************************************************************************

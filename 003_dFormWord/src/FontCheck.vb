@@ -885,8 +885,9 @@ Public Class FontCheck
         Dim progressDialog1 As welsaVan.ProgressDialog = Nothing
         Try
             ' After SaveAs, the open document refers to the copy's file, so the highlights added
-            ' by the batch check go into that document rather than into the original file.
-            SaveDocument(1)
+            ' by the batch check go into that document rather than into the original file. With no
+            ' copy saved (declined or cancelled) the check does not run.
+            If False = SaveDocument(1) Then Exit Function
             progressDialog1 = New welsaVan.ProgressDialog( _
                     PB_MSG_TITLE, _
                     AddressOf FontCheckAllRealProcess, _
@@ -898,6 +899,7 @@ Public Class FontCheck
                     Call FontErrAllDisplay(SYORI_STOP)
                 Case DialogResult.Abort
                     Dim ex As Exception = progressDialog1.Error
+                    MessageBox.Show("フォントチェック　エラー: " & ex.Message)
                 Case Else
             End Select
         Catch ex As Exception
@@ -923,6 +925,7 @@ Public Class FontCheck
             ' 文章ユニーク処理
             Call FontCheckBatch(sender, e)
         Catch ex As Exception
+            Throw ex
         Finally
         End Try
     End Sub
@@ -1476,9 +1479,12 @@ Public Class FontCheck
         Dim blTarget As Boolean = False        ' 実行経過<->結果戻り
 
         Try
-            ' A null registered size accepts any size.
+            ' A null registered size accepts any size. A range of mixed sizes, which Word reports
+            ' as wdUndefined, matches no size, so its characters are checked one by one.
             If True = IsDBNull(DB_SIZE) Then
                 blTarget = True
+                Exit Try
+            ElseIf Word.WdConstants.wdUndefined = FONT_SIZE Then
                 Exit Try
             End If
             ' The condition compares the character's size against the registered size. With 0 a

@@ -138,6 +138,9 @@ Public Class FontchkWord
             PBar.Label3.Visible = False
             PBar.PB_Cell.Visible = False
             Dim ret As DialogResult = PBar.ShowDialog()
+            PBar.Dispose()
+            ' After an error the dialog has shown it, and the run ends there.
+            If ret = DialogResult.Abort Then Exit Sub
             ' An empty grid means GridSetFont exited without finding a font, so GridSetFontafter
             ' was never reached.
             If FontForm.DataGridView1.Rows.Count = 0 Then
@@ -245,8 +248,11 @@ FONT_CHK_W:
             ' example, with 2,000 characters the story bar advances from 1 to 2,000.
             For Each pob In m_oDoc.Characters
                 If FontCheckC.IsTarget(pob.Text) Then
-                    If Not htmFont.ContainsKey(pob.Font.Name) Then
-                        htmFont.Add(pob.Font.Name, "")
+                    ' Theme placeholders are listed under the name that highlighting maps them to.
+                    val = pob.Font.Name
+                    If "+mn-lt" = Trim(val) OrElse "+mj-ea" = Trim(val) OrElse "+mn-ea" = Trim(val) Then val = "ＭＳ Ｐゴシック"
+                    If Not htmFont.ContainsKey(val) Then
+                        htmFont.Add(val, "")
                     End If
                 End If
                 pbvaluevbd += 1
@@ -279,9 +285,11 @@ FONT_CHK_W:
                     For Each pob In stry.TextFrame.TextRange.Characters
                         '定数の場合
                         If FontCheckC.IsTarget(pob.Text) Then
+                            val = pob.Font.Name
+                            If "+mn-lt" = Trim(val) OrElse "+mj-ea" = Trim(val) OrElse "+mn-ea" = Trim(val) Then val = "ＭＳ Ｐゴシック"
                             '登録していない場合
-                            If Not htmFont.ContainsKey(pob.Font.Name) Then
-                                htmFont.Add(pob.Font.Name, "")
+                            If Not htmFont.ContainsKey(val) Then
+                                htmFont.Add(val, "")
                             End If
                         End If
                     Next

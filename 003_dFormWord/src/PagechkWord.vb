@@ -22,6 +22,7 @@ Public Class PagechkWord
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
+            PageForm.Dispose()
             MyBase.Finalize()
         Catch oExcept As Exception
             Throw oExcept

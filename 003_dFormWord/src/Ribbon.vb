@@ -209,6 +209,8 @@ Public Class Ribbon
                         Me.m_oUtility.LicenseError()
                         Exit Sub
                     End If
+                    ' With no document open there is nothing to clear, as for PropertyBtn.
+                    If Globals.ThisAddIn.Application.Documents.Count < 1 Then Exit Sub
                     ' The confirmation comes first, and answering No leaves the document
                     ' untouched.
                     If MsgBoxResult.No = MsgBox("蛍光ペンを全てクリアしますか？", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "蛍光ペンクリア") Then
@@ -253,8 +255,11 @@ Public Class Ribbon
     End Sub
 
     Public Function LoadImage(ByVal imageName As String) As System.Drawing.Bitmap
-        ' imageName is not used. Every image request returns a new copy of the same icon.
-        Return New System.Drawing.Bitmap(My.Resources.Resources.welsaVan.ToBitmap)
+        ' imageName is not used. Every image request returns a new copy of the same icon; the
+        ' bitmap it is copied from is released.
+        Using icon As System.Drawing.Bitmap = My.Resources.Resources.welsaVan.ToBitmap
+            Return New System.Drawing.Bitmap(icon)
+        End Using
     End Function
 #End Region
 

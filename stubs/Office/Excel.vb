@@ -361,6 +361,13 @@ Namespace Global.Microsoft.Office.Interop.Excel
             End Get
         End Property
 
+        ''' <summary>With no merged cells, a cell's merge area is the range itself.</summary>
+        Public ReadOnly Property MergeArea As Range
+            Get
+                Return Me
+            End Get
+        End Property
+
         ''' <summary>The cell's text; a cell the sheet lacks reads as blank and joins the sheet only when its font is set.</summary>
         Private ReadOnly Property Store As TextStore
             Get

@@ -56,6 +56,10 @@ Namespace Global.Microsoft.Office.Interop.Word
         wdDialogToolsAcceptRejectChanges = 506
     End Enum
 
+    Public Enum WdConstants
+        wdUndefined = 9999999
+    End Enum
+
     Public Class View
         Public Property Type As WdViewType = WdViewType.wdPrintView
         Public Property SeekView As WdSeekView = WdSeekView.wdSeekMainDocument
