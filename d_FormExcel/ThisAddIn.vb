@@ -14,7 +14,7 @@ Public Class ThisAddIn
     '機能：アドイン起動時処理
     Public Sub ThisAddIn_Startup()
         Globals.ThisAddIn = Me
-        welsaVan.Utility.GetInstance.Initialize(welsaVan.Utility.APPNEME_EXCEL)
+        welsaVan.Utility.GetInstance.Initialize(welsaVan.Utility.APPNAME_EXCEL)
     End Sub
 
     '機能：リボンの作成

@@ -12,7 +12,7 @@ Public Class ThisAddIn
 
     Public Sub ThisAddIn_Startup()
         Globals.ThisAddIn = Me
-        welsaVan.Utility.GetInstance.Initialize(welsaVan.Utility.APPNEME_WORD)
+        welsaVan.Utility.GetInstance.Initialize(welsaVan.Utility.APPNAME_WORD)
     End Sub
 
     Public Function CreateRibbonExtensibilityObject() As Microsoft.Office.Core.IRibbonExtensibility

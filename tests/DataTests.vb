@@ -20,7 +20,7 @@ Public Class DataTests
     ''' <summary>Stores the template choice the way SelectForm does (HKCU value XLselectid / WDselectid).</summary>
     Private Shared Sub SelectTemplate(ByVal app As String, ByVal id As String)
         Using key As RegistryKey = Registry.CurrentUser.OpenSubKey(RKEYNAME, True)
-            key.SetValue(If(app = Utility.APPNEME_EXCEL, "XLselectid", "WDselectid"), id)
+            key.SetValue(If(app = Utility.APPNAME_EXCEL, "XLselectid", "WDselectid"), id)
         End Using
     End Sub
 
@@ -29,8 +29,8 @@ Public Class DataTests
     End Function
 
     <Theory>
-    <InlineData(Utility.APPNEME_EXCEL, "xl")>
-    <InlineData(Utility.APPNEME_WORD, "wd")>
+    <InlineData(Utility.APPNAME_EXCEL, "xl")>
+    <InlineData(Utility.APPNAME_WORD, "wd")>
     Public Sub ReadsTheSelectedTemplatesRows(ByVal app As String, ByVal t As String)
         FreshStart(app)
         AddTemplate(t, "社内標準", 0, 0)
@@ -62,7 +62,7 @@ Public Class DataTests
 
     <Fact>
     Public Sub EmptyResultsGiveNothing()
-        FreshStart(Utility.APPNEME_EXCEL)
+        FreshStart(Utility.APPNAME_EXCEL)
         AddTemplate("xl", "空", 1, 1)
         Dim u As Utility = Utility.GetInstance()
         Dim fonts As New DataSet, pages As New DataSet
@@ -72,7 +72,7 @@ Public Class DataTests
         Assert.Null(pages)
 
         ' A selection that names no stored template leaves the "not found" values.
-        SelectTemplate(Utility.APPNEME_EXCEL, "7")
+        SelectTemplate(Utility.APPNAME_EXCEL, "7")
         Dim id As Integer, name As String = "x", cond As Integer = 5
         u.SetCriteriadata(id, name, cond, 0)
         Assert.Equal({"-1", Nothing, "5"}, {CStr(id), name, CStr(cond)})
@@ -80,7 +80,7 @@ Public Class DataTests
 
     <Fact>
     Public Sub MissingFileIsRefused()
-        FreshStart(Utility.APPNEME_WORD)
+        FreshStart(Utility.APPNAME_WORD)
         IO.File.Delete(LocalSettingsFile)
         Dim u As Utility = Utility.GetInstance()
         Dim ds As DataSet = Nothing

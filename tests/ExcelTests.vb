@@ -19,7 +19,7 @@ Public Class ExcelTests
     ''' <summary>Settings, template and page row (margins cm: top/bottom, left/right, header/footer), the book, the add-in's start.</summary>
     Private Shared Function Start(Optional ByVal fontDef As Integer = 0, Optional ByVal pageDef As Integer = 0, Optional ByVal paper As Integer = 9, Optional ByVal orientation As Integer = 1,
                                   Optional ByVal tb As Object = 1.5, Optional ByVal lr As Object = 1.5, Optional ByVal hf As Object = 0.5) As Excel.Workbook
-        FreshStart(Utility.APPNEME_EXCEL)
+        FreshStart(Utility.APPNAME_EXCEL)
         Exec("insert into xlSetName(CriteriaName,Select_Form,FontSizeDefine,PageSetupDefine) values('社内標準',0,@p0,@p1)", fontDef, pageDef)
         Exec("insert into xlFont(CriteriaID,FontName,FontSize,FontColor) values(1,@p0,@p1,@p2)", "ＭＳ Ｐゴシック", 11, Color.Black.ToArgb())
         Exec("insert into xlFont(CriteriaID,FontName,FontSize,FontColor) values(1,@p0,@p1,@p2)", "ＭＳ 明朝", 10, Nothing)

@@ -8,7 +8,7 @@ Imports welsaVan
 ''' answering their messages as a user would; then the rows and registry values they left.
 ''' </summary>
 Public Class WelsaVanTests
-    Private Shared ReadOnly XL As String = Utility.APPNEME_EXCEL
+    Private Shared ReadOnly XL As String = Utility.APPNAME_EXCEL
 
     <Fact>
     Public Sub SelectFormStoresTheChosenTemplate()

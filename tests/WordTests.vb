@@ -17,7 +17,7 @@ Public Class WordTests
 
     ''' <summary>The template, the sample document (changed by edit) opened, the add-in started and its ribbon loaded.</summary>
     Private Shared Function Start(Optional ByVal edit As Func(Of String, String) = Nothing) As Word.Document
-        FreshStart(welsaVan.Utility.APPNEME_WORD)
+        FreshStart(welsaVan.Utility.APPNAME_WORD)
         Exec("insert into wdSetName(CriteriaName,Select_Form,FontSizeDefine,PageSetupDefine) values(@p0,0,0,1)", "社内標準")
         Exec("insert into wdFont(CriteriaID,FontName,FontSize,FontColor) values(1,@p0,10.5,NULL),(1,@p1,12,@p2),(1,'Century',10.5,NULL)", "ＭＳ 明朝", "ＭＳ ゴシック", Color.Red.ToArgb())
         Exec("insert into wdPage(CriteriaID,PaperSize,Orientation,TopMargin,BottomMargin,LeftMargin,RightMargin,HeaderMargin,FooterMargin) values(1,7,0,35,30,30,30,15,17.5)")

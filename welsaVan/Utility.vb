@@ -12,8 +12,8 @@ Imports Word = Microsoft.Office.Interop.Word
 Public Class Utility
 #Region " 定数定義 "
   'アプリケーション
-  Public Const APPNEME_EXCEL As String = "Microsoft Excel"
-  Public Const APPNEME_WORD As String = "Microsoft Word"
+  Public Const APPNAME_EXCEL As String = "Microsoft Excel"
+  Public Const APPNAME_WORD As String = "Microsoft Word"
 
     'If LICENSE_TYPE = True Then 販売ライセンス
   Public LICENSE_TYPE As Boolean = True
@@ -115,10 +115,10 @@ Public Class Utility
       Dim sSelectFormKey As String = String.Empty     'RegistryKey Form Name
       Dim sDBlocation As String = String.Empty        'RegistryKey
 
-      ' Any value other than APPNEME_EXCEL takes the Word settings here, but the table-name and
+      ' Any value other than APPNAME_EXCEL takes the Word settings here, but the table-name and
       ' paper-size lookups treat unknown names as neither app.
       m_ThisApp = strThisApp
-      If m_ThisApp = APPNEME_EXCEL Then
+      If m_ThisApp = APPNAME_EXCEL Then
         sDBlocation = My.Settings.XLdblocation
         sOptionalPathKey = My.Settings.XLoptionalpath
         sSelectIDKey = My.Settings.XLselectid
@@ -305,9 +305,9 @@ Public Class Utility
 
     ' Unknown app names leave _PaperSize as Nothing, so callers must handle Nothing.
     Select Case strThisApp
-      Case APPNEME_EXCEL
+      Case APPNAME_EXCEL
         setExcelPaperSize()
-      Case APPNEME_WORD
+      Case APPNAME_WORD
         setWordPaperSize()
       Case Else
         m_PaperSize = Nothing
@@ -529,9 +529,9 @@ Public Class Utility
   Friend Function GetSetupTabeleName() As String
     Dim strSetTabeleName As String = Nothing
     Select Case m_ThisApp
-      Case APPNEME_EXCEL
+      Case APPNAME_EXCEL
         strSetTabeleName = TABLE_NAME_SETUP_EXCEL
-      Case APPNEME_WORD
+      Case APPNAME_WORD
         strSetTabeleName = TABLE_NAME_SETUP_WORD
       Case Else
         ' An unknown app gives an empty table name, and the generated SQL then has no table.
@@ -548,9 +548,9 @@ Public Class Utility
   Friend Function GetFontTabeleName() As String
     Dim strFontTabeleName As String = Nothing
     Select Case m_ThisApp
-      Case APPNEME_EXCEL
+      Case APPNAME_EXCEL
         strFontTabeleName = TABLE_NAME_FONT_EXCEL
-      Case APPNEME_WORD
+      Case APPNAME_WORD
         strFontTabeleName = TABLE_NAME_FONT_WORD
       Case Else
         strFontTabeleName = ""
@@ -566,9 +566,9 @@ Public Class Utility
   Friend Function GetPageTabeleName() As String
     Dim strPageTabeleName As String = Nothing
     Select Case m_ThisApp
-      Case APPNEME_EXCEL
+      Case APPNAME_EXCEL
         strPageTabeleName = TABLE_NAME_PAGE_EXCEL
-      Case APPNEME_WORD
+      Case APPNAME_WORD
         strPageTabeleName = TABLE_NAME_PAGE_WORD
       Case Else
         strPageTabeleName = ""
@@ -679,7 +679,7 @@ Public Class Utility
 
       '選択レジストリキー
       Dim sKeyname As String
-      If m_ThisApp = APPNEME_EXCEL Then
+      If m_ThisApp = APPNAME_EXCEL Then
         sKeyname = My.Settings.XLselectid
       Else
         sKeyname = My.Settings.WDselectid
