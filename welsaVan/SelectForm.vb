@@ -32,7 +32,7 @@ Public Class SelectForm
             concedb = objData.GetConnection
             concedb.Open()
             ' Rows with a higher Select_Form come first, then by ID, which sets the list order.
-            readstr = "select CriteriaID,CriteriaName,Select_Form from " + m_oUtility.GetSetupTabeleName() + " order by Select_Form desc,CriteriaID asc"
+            readstr = "select CriteriaID,CriteriaName,Select_Form from " + m_oUtility.GetSetupTableName() + " order by Select_Form desc,CriteriaID asc"
             Using da As New SqlCeDataAdapter(readstr, concedb)
                 da.Fill(ds)
             End Using
@@ -73,7 +73,7 @@ Public Class SelectForm
                 Else
                     cmd = objData.GetCommand()
                     sb.Append("select CriteriaID,CriteriaName" & ControlChars.CrLf)
-                    sb.Append("from " + m_oUtility.GetSetupTabeleName + ControlChars.CrLf)
+                    sb.Append("from " + m_oUtility.GetSetupTableName + ControlChars.CrLf)
                     sb.Append("where CriteriaName = @CriteriaName" & ControlChars.CrLf)
                     cmd.CommandText = sb.ToString()
                     cmd.Parameters.AddWithValue("@CriteriaName", Trim(cmbForm.Text))

@@ -230,7 +230,7 @@ Public Class SetUpForm
             '-----------------------------------------------------------
             'INSERT
             '-----------------------------------------------------------
-            sql.Append("insert into " & m_oUtility.GetSetupTabeleName() & "(CriteriaName,Select_Form,FontSizeDefine,PageSetupDefine)" & vbCrLf)
+            sql.Append("insert into " & m_oUtility.GetSetupTableName() & "(CriteriaName,Select_Form,FontSizeDefine,PageSetupDefine)" & vbCrLf)
             ' A new template starts with Select_Form, FontSizeDefine and PageSetupDefine all 0.
             ' The name is passed as a parameter.
             sql.Append(" values(@CriteriaName,0,0,0);" & vbCrLf)
@@ -392,7 +392,7 @@ Public Class SetUpForm
             cmd = db.GetCommand()
             ' Only the setup row is deleted here; font and page rows for this CriteriaID are not
             ' touched by this method. iResult is 0 when no row with that ID exists any more.
-            strSQL = "delete from " & m_oUtility.GetSetupTabeleName() & " where CriteriaID = " & changeID
+            strSQL = "delete from " & m_oUtility.GetSetupTableName() & " where CriteriaID = " & changeID
             cmd.CommandText = strSQL
             iResult = cmd.ExecuteNonQuery()
             db.CloseConnection(cmd)
@@ -498,7 +498,7 @@ Public Class SetUpForm
             'UPDATE
             '-----------------------------------------------------------
             cmd = db.GetCommand()
-            strSQL = "update " & m_oUtility.GetSetupTabeleName() & " set CriteriaName = @CriteriaName where CriteriaID = " & changeID
+            strSQL = "update " & m_oUtility.GetSetupTableName() & " set CriteriaName = @CriteriaName where CriteriaID = " & changeID
             cmd.CommandText = strSQL
             cmd.Parameters.AddWithValue("@CriteriaName", Me.txtFormName.Text)
             iResult = cmd.ExecuteNonQuery()
@@ -632,11 +632,11 @@ Public Class SetUpForm
             'INSERT(チェック様式)
             '-----------------------------------------------------------
             sql = New StringBuilder()
-            sql.Append("insert into " & m_oUtility.GetSetupTabeleName() & "(CriteriaName,Select_Form,FontSizeDefine,PageSetupDefine)" & vbCrLf)
+            sql.Append("insert into " & m_oUtility.GetSetupTableName() & "(CriteriaName,Select_Form,FontSizeDefine,PageSetupDefine)" & vbCrLf)
             ' The name goes into the SQL text as a literal, with each single quote doubled: A'B
             ' becomes 'A''B'. Select_Form is reset to 0; FontSizeDefine and PageSetupDefine come
             ' from the source row.
-            sql.Append(" select  '" & Form.Replace("'", "''") & "',0,FontSizeDefine,PageSetupDefine from " & m_oUtility.GetSetupTabeleName() & " where CriteriaID = " & changeID & vbCrLf)
+            sql.Append(" select  '" & Form.Replace("'", "''") & "',0,FontSizeDefine,PageSetupDefine from " & m_oUtility.GetSetupTableName() & " where CriteriaID = " & changeID & vbCrLf)
             cmd.CommandText = sql.ToString
             iID = CType(cmd.ExecuteScalar, Integer)
 
@@ -652,10 +652,10 @@ Public Class SetUpForm
             'INSERT(項目)
             '-----------------------------------------------------------
             sql = New StringBuilder()
-            sql.Append("insert into " & m_oUtility.GetFontTabeleName() & "(CriteriaID,FontName,FontSize,FontColor,FontStyle)" & vbCrLf)
+            sql.Append("insert into " & m_oUtility.GetFontTableName() & "(CriteriaID,FontName,FontSize,FontColor,FontStyle)" & vbCrLf)
             ' Every font row of the source is copied under the new ID. A source with no font rows
             ' copies none, and afRows is not checked.
-            sql.Append(" select  " & iID & ",FontName,FontSize,FontColor,FontStyle from " & m_oUtility.GetFontTabeleName() & " where CriteriaID = " & changeID)
+            sql.Append(" select  " & iID & ",FontName,FontSize,FontColor,FontStyle from " & m_oUtility.GetFontTableName() & " where CriteriaID = " & changeID)
             cmd.CommandText = sql.ToString
             Dim afRows As Integer = cmd.ExecuteNonQuery()
 
@@ -663,9 +663,9 @@ Public Class SetUpForm
             'INSERT(ページ設定)
             '-----------------------------------------------------------
             sql = New StringBuilder()
-            sql.Append("insert into " & m_oUtility.GetPageTabeleName() & "(CriteriaID,PaperSize,Orientation,TopMargin,BottomMargin,LeftMargin,RightMargin,HeaderMargin,FooterMargin)" & vbCrLf)
+            sql.Append("insert into " & m_oUtility.GetPageTableName() & "(CriteriaID,PaperSize,Orientation,TopMargin,BottomMargin,LeftMargin,RightMargin,HeaderMargin,FooterMargin)" & vbCrLf)
             ' Page settings are copied the same way, re-keyed from changeID to iID.
-            sql.Append(" select  " & iID & ",PaperSize,Orientation,TopMargin,BottomMargin,LeftMargin,RightMargin,HeaderMargin,FooterMargin from " & m_oUtility.GetPageTabeleName() & " where CriteriaID = " & changeID)
+            sql.Append(" select  " & iID & ",PaperSize,Orientation,TopMargin,BottomMargin,LeftMargin,RightMargin,HeaderMargin,FooterMargin from " & m_oUtility.GetPageTableName() & " where CriteriaID = " & changeID)
             cmd.CommandText = sql.ToString
             afRows = cmd.ExecuteNonQuery()
 
@@ -931,7 +931,7 @@ Public Class SetUpForm
             newconn = db.GetConnection()
             newconn.Open()
 
-            sql.Append("select * from " & m_oUtility.GetSetupTabeleName() & " order by CriteriaID asc")
+            sql.Append("select * from " & m_oUtility.GetSetupTableName() & " order by CriteriaID asc")
             Using da As SqlCeDataAdapter = New SqlCeDataAdapter(sql.ToString, newconn)
                 da.Fill(ds)
 

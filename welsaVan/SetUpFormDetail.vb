@@ -251,7 +251,7 @@ Public Class SetUpFormDetail
 
             'SQL文組み立て
             _strBuilder.Append("select CriteriaName, FontSizeDefine, PageSetupDefine" & vbCrLf)
-            _strBuilder.Append("from " & m_oUtility.GetSetupTabeleName() & vbCrLf)
+            _strBuilder.Append("from " & m_oUtility.GetSetupTableName() & vbCrLf)
             _strBuilder.Append("where CriteriaID =" & m_FormID)
 
             '--コネクション、トランザクション、SQL文の設定
@@ -439,7 +439,7 @@ Public Class SetUpFormDetail
 
             '--SQL文組み立て
             _strBuilder.Append("select FontID, FontName, FontSize, FontColor, FontStyle" & vbCrLf)
-            _strBuilder.Append("from " & m_oUtility.GetFontTabeleName() & vbCrLf)
+            _strBuilder.Append("from " & m_oUtility.GetFontTableName() & vbCrLf)
             _strBuilder.Append("where CriteriaID =" & m_FormID & vbCrLf)
             _strBuilder.Append("order by FontName, FontSize, FontColor")
 
@@ -958,7 +958,7 @@ Public Class SetUpFormDetail
 
                     'SQL文組み立て
                     If 1 = nCmdType Then
-                        _strBuilder.Append("insert into " & m_oUtility.GetFontTabeleName() & _
+                        _strBuilder.Append("insert into " & m_oUtility.GetFontTableName() & _
                             "(CriteriaID,FontName,FontSize,FontColor)" & vbCrLf)
 
                         ' The font name is the only text value; doubling single quotes keeps it
@@ -971,7 +971,7 @@ Public Class SetUpFormDetail
                             _formColor & ");" & vbCrLf)
 
                     ElseIf 2 = nCmdType Then
-                        _strBuilder.Append("update " & m_oUtility.GetFontTabeleName() & _
+                        _strBuilder.Append("update " & m_oUtility.GetFontTableName() & _
                             " set FontName = '" & cmbFont.Text.Replace("'", "''") & "', " & vbCrLf)
 
                         _strBuilder.Append("FontSize =  " & _Size & "," & vbCrLf)
@@ -987,7 +987,7 @@ Public Class SetUpFormDetail
                     _strSQL = _strBuilder.ToString()
 
                 Case 3
-                    _strSQL = "delete from " & m_oUtility.GetFontTabeleName() & _
+                    _strSQL = "delete from " & m_oUtility.GetFontTableName() & _
                             " where CriteriaID = " & m_FormID & _
                             " and FontID =" & nFontID
 
@@ -1029,7 +1029,7 @@ Public Class SetUpFormDetail
                 _tmpCmd = _dB.GetCommand()
 
                 '--コネクション、トランザクション、SQL文の設定
-                _tmpCmd.CommandText = "update " & m_oUtility.GetSetupTabeleName() & _
+                _tmpCmd.CommandText = "update " & m_oUtility.GetSetupTableName() & _
                      " set FontSizeDefine = " & cmbCond.SelectedIndex & vbCrLf & _
                     " where CriteriaID = " & m_FormID
 
@@ -1235,7 +1235,7 @@ Public Class SetUpFormDetail
             '--SQL文組み立て
             _strBuilder.Append("select pageID, PaperSize, Orientation, TopMargin, " & _
                         "BottomMargin, LeftMargin, RightMargin, HeaderMargin, FooterMargin " & vbCrLf)
-            _strBuilder.Append("from " & m_oUtility.GetPageTabeleName() & vbCrLf)
+            _strBuilder.Append("from " & m_oUtility.GetPageTableName() & vbCrLf)
             _strBuilder.Append("where CriteriaID =" & m_FormID & vbCrLf)
             _strBuilder.Append("order by PaperSize, Orientation")
 
@@ -1992,7 +1992,7 @@ Public Class SetUpFormDetail
 
                     'SQL文組み立て
                     If 1 = nCmdType Then
-                        _strBuilder.Append("insert into " & m_oUtility.GetPageTabeleName())
+                        _strBuilder.Append("insert into " & m_oUtility.GetPageTableName())
                         _strBuilder.Append("(CriteriaID, PaperSize, Orientation, TopMargin, " & _
                                 "BottomMargin, LeftMargin, RightMargin, HeaderMargin, " & _
                                 "FooterMargin)" & vbCrLf)
@@ -2011,7 +2011,7 @@ Public Class SetUpFormDetail
                             _tmpPrintSetting._strFooter & ");")
 
                     ElseIf 2 = nCmdType Then
-                        _strBuilder.Append("update " & m_oUtility.GetPageTabeleName() & _
+                        _strBuilder.Append("update " & m_oUtility.GetPageTableName() & _
                         " set PaperSize = " & _sizeNumTemp & vbCrLf & _
                         ", Orientation = " & _directionTemp & "," & vbCrLf)
 
@@ -2036,7 +2036,7 @@ Public Class SetUpFormDetail
                     _strSQL = _strBuilder.ToString()
 
                 Case 3
-                    _strSQL = "delete from " & m_oUtility.GetPageTabeleName() & _
+                    _strSQL = "delete from " & m_oUtility.GetPageTableName() & _
                             " where CriteriaID = " & m_FormID & _
                             " and PageID =" & nPageID
 
@@ -2077,7 +2077,7 @@ Public Class SetUpFormDetail
                 _tmpCmd = _dB.GetCommand()
 
                 '--コネクション、トランザクション、SQL文の設定
-                _tmpCmd.CommandText = "update " & m_oUtility.GetSetupTabeleName() & _
+                _tmpCmd.CommandText = "update " & m_oUtility.GetSetupTableName() & _
                      " set PageSetupDefine = " & cmbCondYohaku.SelectedIndex & vbCrLf & _
                     " where CriteriaID = " & m_FormID
 

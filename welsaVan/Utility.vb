@@ -522,58 +522,58 @@ Public Class Utility
 #Region "TableName..."
 
   ''' <summary>
-  ''' SetupTabelName
+  ''' SetupTableName
   ''' </summary>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  Friend Function GetSetupTabeleName() As String
-    Dim strSetTabeleName As String = Nothing
+  Friend Function GetSetupTableName() As String
+    Dim strSetTableName As String = Nothing
     Select Case m_ThisApp
       Case APPNAME_EXCEL
-        strSetTabeleName = TABLE_NAME_SETUP_EXCEL
+        strSetTableName = TABLE_NAME_SETUP_EXCEL
       Case APPNAME_WORD
-        strSetTabeleName = TABLE_NAME_SETUP_WORD
+        strSetTableName = TABLE_NAME_SETUP_WORD
       Case Else
         ' An unknown app gives an empty table name, and the generated SQL then has no table.
-        strSetTabeleName = ""
+        strSetTableName = ""
     End Select
-    Return strSetTabeleName
+    Return strSetTableName
   End Function
 
   ''' <summary>
-  ''' FontTabelName
+  ''' FontTableName
   ''' </summary>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  Friend Function GetFontTabeleName() As String
-    Dim strFontTabeleName As String = Nothing
+  Friend Function GetFontTableName() As String
+    Dim strFontTableName As String = Nothing
     Select Case m_ThisApp
       Case APPNAME_EXCEL
-        strFontTabeleName = TABLE_NAME_FONT_EXCEL
+        strFontTableName = TABLE_NAME_FONT_EXCEL
       Case APPNAME_WORD
-        strFontTabeleName = TABLE_NAME_FONT_WORD
+        strFontTableName = TABLE_NAME_FONT_WORD
       Case Else
-        strFontTabeleName = ""
+        strFontTableName = ""
     End Select
-    Return strFontTabeleName
+    Return strFontTableName
   End Function
 
   ''' <summary>
-  ''' PageTabelName
+  ''' PageTableName
   ''' </summary>
   ''' <returns></returns>
   ''' <remarks></remarks>
-  Friend Function GetPageTabeleName() As String
-    Dim strPageTabeleName As String = Nothing
+  Friend Function GetPageTableName() As String
+    Dim strPageTableName As String = Nothing
     Select Case m_ThisApp
       Case APPNAME_EXCEL
-        strPageTabeleName = TABLE_NAME_PAGE_EXCEL
+        strPageTableName = TABLE_NAME_PAGE_EXCEL
       Case APPNAME_WORD
-        strPageTabeleName = TABLE_NAME_PAGE_WORD
+        strPageTableName = TABLE_NAME_PAGE_WORD
       Case Else
-        strPageTabeleName = ""
+        strPageTableName = ""
     End Select
-    Return strPageTabeleName
+    Return strPageTableName
   End Function
 #End Region
 
@@ -594,7 +594,7 @@ Public Class Utility
       ConnectionSQLCE = sqlCE.GetConnection
       ConnectionSQLCE.Open()
       sqlBuilder.Append("select *" & ControlChars.CrLf)
-      sqlBuilder.Append("from " + GetPageTabeleName() + ControlChars.CrLf)
+      sqlBuilder.Append("from " + GetPageTableName() + ControlChars.CrLf)
       sqlBuilder.Append("where " + ControlChars.CrLf)
       ' The ID is an Integer, so only digits reach the SQL text.
       sqlBuilder.Append("CriteriaID = " + CStr(CriterialID) & ControlChars.CrLf)
@@ -634,7 +634,7 @@ Public Class Utility
       ConnectionSQLCE = sqlCE.GetConnection
       ConnectionSQLCE.Open()
       sqlBuilder.Append("select FontID, FontName, FontSize, FontColor" & ControlChars.CrLf)
-      sqlBuilder.Append("from " + GetFontTabeleName() + ControlChars.CrLf)
+      sqlBuilder.Append("from " + GetFontTableName() + ControlChars.CrLf)
       sqlBuilder.Append("where " + ControlChars.CrLf)
       sqlBuilder.Append("CriteriaID = " + CStr(CriterialID) & ControlChars.CrLf)
 
@@ -700,7 +700,7 @@ Public Class Utility
         sqlBuilder.Append("select CriteriaID, CriteriaName, PageSetupDefine" & ControlChars.CrLf)
       End If
 
-      sqlBuilder.Append("from " + GetSetupTabeleName() & ControlChars.CrLf)
+      sqlBuilder.Append("from " + GetSetupTableName() & ControlChars.CrLf)
       ' Converting through CInt lets only a number into the SQL. Non-numeric registry text throws
       ' here.
       sqlBuilder.Append("where CriteriaID = " & CStr(CInt(nID)) & ControlChars.CrLf)
