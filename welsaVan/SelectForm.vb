@@ -26,9 +26,9 @@ Public Class SelectForm
             End If
             ' The key must already exist, or the next line throws and the load fails after showing
             ' the message.
-            Dim setform As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(My.Resources.RKEYNAME)
-            Dim Setitem As String = setform.GetValue(r_DBidname)
-            setform.Close()
+            Dim regkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(My.Resources.RKEYNAME)
+            Dim Setitem As String = regkey.GetValue(r_DBidname)
+            regkey.Close()
             concedb = objData.GetConnection
             concedb.Open()
             ' Rows with a higher Select_Form come first, then by ID, which sets the list order.
@@ -88,10 +88,10 @@ Public Class SelectForm
                     lblForm.Text = cmbForm.Text
 
                     ' The key is opened writable here, unlike in the load step.
-                    Dim setform As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(My.Resources.RKEYNAME, True)
-                    setform.SetValue(r_DBidname, cmbForm.Text)
-                    setform.SetValue(r_DBid, itemid)
-                    setform.Close()
+                    Dim regkey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(My.Resources.RKEYNAME, True)
+                    regkey.SetValue(r_DBidname, cmbForm.Text)
+                    regkey.SetValue(r_DBid, itemid)
+                    regkey.Close()
 
                 End If
             End If

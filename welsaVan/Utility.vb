@@ -134,21 +134,21 @@ Public Class Utility
       InitializePaperSize()
 
       '特殊機能制限確認
-      Dim RegistryKye As RegistryKey = Registry.LocalMachine.OpenSubKey(My.Resources.RKEYNAME)
-      sErrorType = RegistryKye.GetValue(My.Settings.EError)
-      RegistryKye.Close()
+      Dim RegistryKey As RegistryKey = Registry.LocalMachine.OpenSubKey(My.Resources.RKEYNAME)
+      sErrorType = RegistryKey.GetValue(My.Settings.EError)
+      RegistryKey.Close()
 
       'バージョン確認 -- ユーザーレジストリ
-      RegistryKye = Registry.CurrentUser.OpenSubKey(My.Resources.RKEYNAME)
+      RegistryKey = Registry.CurrentUser.OpenSubKey(My.Resources.RKEYNAME)
       ' On first run for this user the key is created and both Excel and Word start on the local
       ' database.
-      If RegistryKye Is Nothing Then
-        RegistryKye = Registry.CurrentUser.CreateSubKey(My.Resources.RKEYNAME)
-        RegistryKye.SetValue(My.Settings.XLdblocation, My.Resources.REG_DBTYPE_LOCAL)
-        RegistryKye.SetValue(My.Settings.WDdblocation, My.Resources.REG_DBTYPE_LOCAL)
+      If RegistryKey Is Nothing Then
+        RegistryKey = Registry.CurrentUser.CreateSubKey(My.Resources.RKEYNAME)
+        RegistryKey.SetValue(My.Settings.XLdblocation, My.Resources.REG_DBTYPE_LOCAL)
+        RegistryKey.SetValue(My.Settings.WDdblocation, My.Resources.REG_DBTYPE_LOCAL)
       End If
-      sDBType = RegistryKye.GetValue(sDBlocation)
-      RegistryKye.Close()
+      sDBType = RegistryKey.GetValue(sDBlocation)
+      RegistryKey.Close()
 
       ' A standard edition may not use the shared database. The stored choice is reset to local
       ' and the selected form and ID are cleared, because they belonged to the other database.
@@ -157,20 +157,20 @@ Public Class Utility
 
         sDBType = My.Resources.REG_DBTYPE_LOCAL
         ' Opened writable; the earlier handles were read-only.
-        RegistryKye = Registry.CurrentUser.OpenSubKey(My.Resources.RKEYNAME, True)
-        RegistryKye.SetValue(sDBlocation, My.Resources.REG_DBTYPE_LOCAL)
-        RegistryKye.SetValue(sSelectFormKey, "")
-        RegistryKye.SetValue(sSelectIDKey, "")
-        RegistryKye.Close()
+        RegistryKey = Registry.CurrentUser.OpenSubKey(My.Resources.RKEYNAME, True)
+        RegistryKey.SetValue(sDBlocation, My.Resources.REG_DBTYPE_LOCAL)
+        RegistryKey.SetValue(sSelectFormKey, "")
+        RegistryKey.SetValue(sSelectIDKey, "")
+        RegistryKey.Close()
       End If
 
       'DB種類確認 -- ユーザーレジストリ
       If sDBType = My.Resources.REG_DBTYPE_LOCAL Then
         m_ConnectionDB = m_AppDataFolder + DB_CONNECTION
       Else
-        RegistryKye = Registry.CurrentUser.OpenSubKey(My.Resources.RKEYNAME)
-        m_ConnectionDB = RegistryKye.GetValue(sOptionalPathKey)
-        RegistryKye.Close()
+        RegistryKey = Registry.CurrentUser.OpenSubKey(My.Resources.RKEYNAME)
+        m_ConnectionDB = RegistryKey.GetValue(sOptionalPathKey)
+        RegistryKey.Close()
       End If
     Catch ex As Exception
       MessageBox.Show("Utility 204  " & ex.Message)
@@ -581,10 +581,10 @@ Public Class Utility
   ''' <summary>
   ''' データ取得
   ''' </summary>
-  ''' <param name="CriterialID">選択Key</param>
+  ''' <param name="CriteriaID">選択Key</param>
   ''' <param name="PagedataSet">DataSet</param>
   ''' <remarks></remarks>
-  Public Sub SetPagedata(ByVal CriterialID As Integer, ByRef PagedataSet As DataSet)
+  Public Sub SetPagedata(ByVal CriteriaID As Integer, ByRef PagedataSet As DataSet)
     Dim ConnectionSQLCE As New SqlCeConnection
     Dim sqlCE As New DataAccess(m_ConnectionDB)
     Dim sqlBuilder As New Text.StringBuilder
@@ -597,7 +597,7 @@ Public Class Utility
       sqlBuilder.Append("from " + GetPageTableName() + ControlChars.CrLf)
       sqlBuilder.Append("where " + ControlChars.CrLf)
       ' The ID is an Integer, so only digits reach the SQL text.
-      sqlBuilder.Append("CriteriaID = " + CStr(CriterialID) & ControlChars.CrLf)
+      sqlBuilder.Append("CriteriaID = " + CStr(CriteriaID) & ControlChars.CrLf)
 
       Using da As New SqlCeDataAdapter(sqlBuilder.ToString, ConnectionSQLCE)
         da.Fill(PagedataSet)
@@ -622,10 +622,10 @@ Public Class Utility
   ''' <summary>
   ''' データ取得
   ''' </summary>
-  ''' <param name="CriterialID">選択Key</param>
+  ''' <param name="CriteriaID">選択Key</param>
   ''' <param name="FontdataSet">DataSet</param>
   ''' <remarks></remarks>
-  Public Sub SetFontdata(ByVal CriterialID As Integer, ByRef FontdataSet As DataSet)
+  Public Sub SetFontdata(ByVal CriteriaID As Integer, ByRef FontdataSet As DataSet)
     Dim ConnectionSQLCE As New SqlCeConnection
     Dim sqlCE As New DataAccess(m_ConnectionDB)
     Dim sqlBuilder As New Text.StringBuilder
@@ -636,7 +636,7 @@ Public Class Utility
       sqlBuilder.Append("select FontID, FontName, FontSize, FontColor" & ControlChars.CrLf)
       sqlBuilder.Append("from " + GetFontTableName() + ControlChars.CrLf)
       sqlBuilder.Append("where " + ControlChars.CrLf)
-      sqlBuilder.Append("CriteriaID = " + CStr(CriterialID) & ControlChars.CrLf)
+      sqlBuilder.Append("CriteriaID = " + CStr(CriteriaID) & ControlChars.CrLf)
 
       Using da As New SqlCeDataAdapter(sqlBuilder.ToString, ConnectionSQLCE)
         da.Fill(FontdataSet)
