@@ -15,7 +15,7 @@ Public Class FontchkForm
         Try
             ' Excel hosts pick a text colour through CharColor; every other host picks a highlight
             ' colour through HighlightColor.
-            If "Microsoft Excel" = m_oUtility._ThisApp Then
+            If Utility.APPNAME_EXCEL = m_oUtility._ThisApp Then
                 oCColor = New CharColor()
                 If DialogResult.OK = oCColor.ShowDialog(Me) Then    'Me = DialogParent
                     SelectColor = oCColor.m_Color

@@ -21,7 +21,7 @@ Public Class PagechkForm
                 ' throws.
                 Dim n As Integer = Integer.Parse(CStr(DataGridView6(0, e.RowIndex).Value))
                 ' Any host other than an exact "Microsoft Excel" is treated as Word.
-                If "Microsoft Excel" = Me.m_oUtility._ThisApp Then
+                If Utility.APPNAME_EXCEL = Me.m_oUtility._ThisApp Then
                     Dim oSheet As Object = Nothing
                     oSheet = Me.m_thisbook.Sheets(n)
                     oSheet.Select()

@@ -76,7 +76,7 @@ Public Class ProgressDialog
             Me.PB_Cell.Maximum = 0
             Me.PB_Cell.Value = 0
 
-            If "Microsoft Excel" = Me.m_oUtility._ThisApp Then
+            If Utility.APPNAME_EXCEL = Me.m_oUtility._ThisApp Then
                 Me.Label1.Text = LABEL_TOP_EXCEL
                 Me.Label2.Text = LABEL_MIDDLE_EXCEL
                 Me.Label3.Text = LABEL_BOTTOM_EXCEL

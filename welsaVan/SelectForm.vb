@@ -19,7 +19,7 @@ Public Class SelectForm
         Try
             ' The settings hold registry value names rather than the choice itself, so Excel and
             ' Word each keep their own selected criterion under the same key.
-            If "Microsoft Excel" = m_oUtility._ThisApp Then
+            If Utility.APPNAME_EXCEL = m_oUtility._ThisApp Then
                 r_DBid = My.Settings.XLselectid : r_DBidname = My.Settings.XLselectform
             Else
                 r_DBid = My.Settings.WDselectid : r_DBidname = My.Settings.WDselectform

@@ -80,7 +80,7 @@ Public Class SetUpForm
     ''' loads the grid.
     ''' </summary>
     Private Sub SetUpForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        If "Microsoft Excel" = m_oUtility._ThisApp Then
+        If Utility.APPNAME_EXCEL = m_oUtility._ThisApp Then
             r_DBlo = My.Settings.XLdblocation
             r_DBFolder = My.Settings.XLoptionalpath
             r_DBid = My.Settings.XLselectid

@@ -162,7 +162,7 @@ Public Class SetUpFormDetail
 
             ' The host application decides which setting names the registry value that holds the
             ' database location.
-            If "Microsoft Excel" = m_oUtility._ThisApp Then
+            If Utility.APPNAME_EXCEL = m_oUtility._ThisApp Then
                 _dbLocation = My.Settings.XLdblocation
             Else
                 _dbLocation = My.Settings.WDdblocation
@@ -1279,7 +1279,7 @@ Public Class SetUpFormDetail
 
 
                 Select Case m_oUtility._ThisApp
-                    Case "Microsoft Excel"
+                    Case Utility.APPNAME_EXCEL
                         ' The codes follow each host's orientation enumeration: in Excel 1 is
                         ' portrait and 2 landscape, in Word 0 is portrait and 1 landscape.
                         ' ComposedPageSettingCmd writes the same codes, so both places must change
@@ -1296,7 +1296,7 @@ Public Class SetUpFormDetail
                         ' inside the loop, so with no rows it keeps its designer text.
                         Label9.Text = "余白(単位 ㎝)"
 
-                    Case "Microsoft Word"
+                    Case Utility.APPNAME_WORD
                         If 0 = _lOrientation Then
                             strOrientation = "縦"
                         ElseIf 1 = _lOrientation Then
@@ -1937,7 +1937,7 @@ Public Class SetUpFormDetail
                     End If
 
                     Select Case m_oUtility._ThisApp
-                        Case "Microsoft Excel"
+                        Case Utility.APPNAME_EXCEL
                             If "縦" = cmbPrint.Text Then
                                 _directionTemp = 1
                             ElseIf "横" = cmbPrint.Text Then
@@ -1948,7 +1948,7 @@ Public Class SetUpFormDetail
                                 _directionTemp = -1
                             End If
 
-                        Case "Microsoft Word"
+                        Case Utility.APPNAME_WORD
                             If "縦" = cmbPrint.Text Then
                                 _directionTemp = 0
                             ElseIf "横" = cmbPrint.Text Then
