@@ -699,7 +699,7 @@ Public Class SetUpForm
             '-----------------------------------------------------------
             ' ファイルを開くダイアログ ボックスを表示
             '-----------------------------------------------------------
-            strFileName = m_oUtility.ShowFileDialog("settings.sdf", "c:\", "SDFファイル(*.sdf;*.sdf)|*.sdf;*.sdf|すべてのファイル(*.*)|*.*", "チェック様式ファイルを選択してください", 0)
+            strFileName = m_oUtility.ShowFileDialog("settings.sdf", "c:\", "SDFファイル(*.sdf;*.sdf)|*.sdf;*.sdf|すべてのファイル(*.*)|*.*", "チェック様式ファイルを選択してください", Utility.DIALOG_OPEN)
 
             '-----------------------------------------------------------
             ' チェック様式ファイルを選択されたか?
@@ -839,11 +839,11 @@ Public Class SetUpForm
                 If res = False Then
 
                     ' ユーザーが設定したフォルダが読み込めないのでアラート表示
-                    MsgBox("参照する様式設定ファイルを選択して下さい。", MsgBoxStyle.Information, "welsaVan Pro")
+                    MsgBox("参照する様式設定ファイルを選択して下さい。", MsgBoxStyle.Information, Utility.MSG_TITLE)
                     '-----------------------------------------------------------
                     ' ファイルを開くダイアログ ボックスを表示
                     '-----------------------------------------------------------
-                    chkoptpath = m_oUtility.ShowFileDialog("settings.sdf", "c:\", "SDFファイル(*.sdf;*.sdf)|*.sdf;*.sdf|すべてのファイル(*.*)|*.*", "チェック様式ファイルを選択してください", 0)
+                    chkoptpath = m_oUtility.ShowFileDialog("settings.sdf", "c:\", "SDFファイル(*.sdf;*.sdf)|*.sdf;*.sdf|すべてのファイル(*.*)|*.*", "チェック様式ファイルを選択してください", Utility.DIALOG_OPEN)
 
                     If chkoptpath = "" Then
                         ' If the stored type is still local, GridDisplay puts the combo back on
@@ -916,8 +916,8 @@ Public Class SetUpForm
 
                 ' The path is built by plain concatenation, so _AppDataFolder has to end with a
                 ' separator. A folder of "D:\data\" gives "D:\data\settings.sdf".
-                db = New DataAccess(m_oUtility._AppDataFolder & "settings.sdf")
-                m_oUtility._ConnectionDB = m_oUtility._AppDataFolder & "settings.sdf"
+                db = New DataAccess(m_oUtility._AppDataFolder & Utility.DB_CONNECTION)
+                m_oUtility._ConnectionDB = m_oUtility._AppDataFolder & Utility.DB_CONNECTION
                 bntDbChange.Visible = False
                 '-----------------------------------------------------------
                 'ユーザーモード表示

@@ -742,7 +742,7 @@ Public Class Utility
   ''' <param name="strTitle">ダイアログタイトル</param>
   ''' <returns>ファイルパス[C:\xxx\xxx.xlx]</returns>
   ''' <remarks></remarks>
-  Public Function ShowFileDialog(ByVal strFileName As String, ByVal strFilePath As String, ByVal strFileFilter As String, ByVal strTitle As String, Optional ByVal nDialogType As Integer = 0) As String
+  Public Function ShowFileDialog(ByVal strFileName As String, ByVal strFilePath As String, ByVal strFileFilter As String, ByVal strTitle As String, Optional ByVal nDialogType As Integer = DIALOG_OPEN) As String
     ' Declared as Object so one With block can set members of both dialog types through late
     ' binding. OverwritePrompt exists only on SaveFileDialog, and CheckFileExists is set only for
     ' the open type 0.
@@ -750,7 +750,7 @@ Public Class Utility
     Dim strFileSelect As String = String.Empty
     Try
       'ファイルダイアログー
-      If 1 = nDialogType Then
+      If DIALOG_SAVEAS = nDialogType Then
         fileDialog = New SaveFileDialog
       Else
         fileDialog = New OpenFileDialog
@@ -763,10 +763,10 @@ Public Class Utility
         .Title = strTitle                         'フォルダダイアログタイトル
         .RestoreDirectory = True                  'ダイアログを閉じる前に、現在のディレクトリを復元
         .CheckPathExists = True                   '存在しないパスが指定されたときに警告を表
-        If 1 = nDialogType Then
+        If DIALOG_SAVEAS = nDialogType Then
           .OverwritePrompt = True                 ''すでに存在するファイル名  警告
         End If
-        If 0 = nDialogType Then
+        If DIALOG_OPEN = nDialogType Then
           .CheckFileExists = True                 '存在しないファイルの名前が指定されたとき
         End If
       End With
