@@ -331,8 +331,7 @@ Public Class SetUpFormDetail
     '******************************
     Private Const COMMAND_INSERT As Integer = 1
     ''' <summary>
-    ''' The SQL builders are called with the literals 1, 2 and 3, which must keep matching these
-    ''' values for insert, update and delete.
+    ''' The SQL builders are called with these values for insert, update and delete.
     ''' </summary>
     Private Const COMMAND_UPDATE As Integer = 2
     Private Const COMMAND_DELETE As Integer = 3
@@ -613,7 +612,7 @@ Public Class SetUpFormDetail
                 _tmpCmd = _dB.GetCommand()
 
                 '--コネクション、トランザクション、SQL文の設定
-                _tmpCmd.CommandText = ComposedFontSettingCmd(1)
+                _tmpCmd.CommandText = ComposedFontSettingCmd(COMMAND_INSERT)
 
                 _settingID = CType(_tmpCmd.ExecuteScalar, Integer)
 
@@ -700,7 +699,7 @@ Public Class SetUpFormDetail
                 _tmpCmd = _dB.GetCommand()
 
                 '--コネクション、トランザクション、SQL文の設定
-                _tmpCmd.CommandText = ComposedFontSettingCmd(3, _deleteID)
+                _tmpCmd.CommandText = ComposedFontSettingCmd(COMMAND_DELETE, _deleteID)
                 ' A result of 0 rows means the setting was already gone or belongs to another
                 ' template, since the delete also filters on CriteriaID.
                 _affectedRowCount = _tmpCmd.ExecuteNonQuery()
@@ -777,7 +776,7 @@ Public Class SetUpFormDetail
                 _tmpCmd = _dB.GetCommand()
 
                 '--コネクション、トランザクション、SQL文の設定
-                _tmpCmd.CommandText = ComposedFontSettingCmd(2, _updateID)
+                _tmpCmd.CommandText = ComposedFontSettingCmd(COMMAND_UPDATE, _updateID)
 
                 _affectedRowCount = _tmpCmd.ExecuteNonQuery()
 
@@ -943,7 +942,7 @@ Public Class SetUpFormDetail
 
         Try
             Select Case nCmdType
-                Case 1, 2
+                Case COMMAND_INSERT, COMMAND_UPDATE
                     If Not "" = Trim(cmbSize.Text) Then
                         _Size = Double.Parse(StrConv(cmbSize.Text, vbNarrow, 0)).ToString
                     End If
@@ -957,7 +956,7 @@ Public Class SetUpFormDetail
                     End If
 
                     'SQL文組み立て
-                    If 1 = nCmdType Then
+                    If COMMAND_INSERT = nCmdType Then
                         _strBuilder.Append("insert into " & m_oUtility.GetFontTableName() & _
                             "(CriteriaID,FontName,FontSize,FontColor)" & vbCrLf)
 
@@ -970,7 +969,7 @@ Public Class SetUpFormDetail
                         _strBuilder.Append(_Size & "," & vbCrLf & _
                             _formColor & ");" & vbCrLf)
 
-                    ElseIf 2 = nCmdType Then
+                    ElseIf COMMAND_UPDATE = nCmdType Then
                         _strBuilder.Append("update " & m_oUtility.GetFontTableName() & _
                             " set FontName = '" & cmbFont.Text.Replace("'", "''") & "', " & vbCrLf)
 
@@ -986,7 +985,7 @@ Public Class SetUpFormDetail
 
                     _strSQL = _strBuilder.ToString()
 
-                Case 3
+                Case COMMAND_DELETE
                     _strSQL = "delete from " & m_oUtility.GetFontTableName() & _
                             " where CriteriaID = " & m_FormID & _
                             " and FontID =" & nFontID
@@ -1449,7 +1448,7 @@ Public Class SetUpFormDetail
                 _tmpCmd = _dB.GetCommand()
 
                 '--コネクション、トランザクション、SQL文の設定
-                _tmpCmd.CommandText = ComposedPageSettingCmd(1)
+                _tmpCmd.CommandText = ComposedPageSettingCmd(COMMAND_INSERT)
 
                 _settingID = CType(_tmpCmd.ExecuteScalar, Integer)
 
@@ -1530,7 +1529,7 @@ Public Class SetUpFormDetail
                 _tmpCmd = _dB.GetCommand()
 
                 '--コネクション、トランザクション、SQL文の設定
-                _tmpCmd.CommandText = ComposedPageSettingCmd(3, _deleteID)
+                _tmpCmd.CommandText = ComposedPageSettingCmd(COMMAND_DELETE, _deleteID)
                 _affectedRowCount = _tmpCmd.ExecuteNonQuery()
                 _dB.CloseConnection(_tmpCmd)
 
@@ -1609,7 +1608,7 @@ Public Class SetUpFormDetail
                 _tmpCmd = _dB.GetCommand()
 
                 '--コネクション、トランザクション、SQL文の設定
-                _tmpCmd.CommandText = ComposedPageSettingCmd(2, _updateID)
+                _tmpCmd.CommandText = ComposedPageSettingCmd(COMMAND_UPDATE, _updateID)
 
                 _affectedRowCount = _tmpCmd.ExecuteNonQuery()
 
@@ -1925,7 +1924,7 @@ Public Class SetUpFormDetail
 
         Try
             Select Case nCmdType
-                Case 1, 2
+                Case COMMAND_INSERT, COMMAND_UPDATE
 
                     _paperSizeTemp = m_oUtility._PaperSize
                     ' The combo index is used directly as an index into the same collection that
@@ -1991,7 +1990,7 @@ Public Class SetUpFormDetail
                     End If
 
                     'SQL文組み立て
-                    If 1 = nCmdType Then
+                    If COMMAND_INSERT = nCmdType Then
                         _strBuilder.Append("insert into " & m_oUtility.GetPageTableName())
                         _strBuilder.Append("(CriteriaID, PaperSize, Orientation, TopMargin, " & _
                                 "BottomMargin, LeftMargin, RightMargin, HeaderMargin, " & _
@@ -2010,7 +2009,7 @@ Public Class SetUpFormDetail
                         _strBuilder.Append(_tmpPrintSetting._strHeader & "," & vbCrLf & _
                             _tmpPrintSetting._strFooter & ");")
 
-                    ElseIf 2 = nCmdType Then
+                    ElseIf COMMAND_UPDATE = nCmdType Then
                         _strBuilder.Append("update " & m_oUtility.GetPageTableName() & _
                         " set PaperSize = " & _sizeNumTemp & vbCrLf & _
                         ", Orientation = " & _directionTemp & "," & vbCrLf)
@@ -2035,7 +2034,7 @@ Public Class SetUpFormDetail
 
                     _strSQL = _strBuilder.ToString()
 
-                Case 3
+                Case COMMAND_DELETE
                     _strSQL = "delete from " & m_oUtility.GetPageTableName() & _
                             " where CriteriaID = " & m_FormID & _
                             " and PageID =" & nPageID
