@@ -466,15 +466,15 @@ Public Class SetUpFormDetail
                     ' The colour cell paints text and background in the same colour, also when
                     ' selected. The number is hidden and only a swatch shows; a null colour shows
                     ' as a white swatch. Column 3 is FONT_INDEX_COLOR.
-                    DataGridView1.Item(3, _count).Style.BackColor = Color.White
-                    DataGridView1.Item(3, _count).Style.ForeColor = Color.White
-                    DataGridView1.Item(3, _count).Style.SelectionBackColor = Color.White
-                    DataGridView1.Item(3, _count).Style.SelectionForeColor = Color.White
+                    DataGridView1.Item(FONT_INDEX_COLOR, _count).Style.BackColor = Color.White
+                    DataGridView1.Item(FONT_INDEX_COLOR, _count).Style.ForeColor = Color.White
+                    DataGridView1.Item(FONT_INDEX_COLOR, _count).Style.SelectionBackColor = Color.White
+                    DataGridView1.Item(FONT_INDEX_COLOR, _count).Style.SelectionForeColor = Color.White
                 Else
-                    DataGridView1.Item(3, _count).Style.BackColor = Color.FromArgb(CInt(_color))
-                    DataGridView1.Item(3, _count).Style.ForeColor = Color.FromArgb(CInt(_color))
-                    DataGridView1.Item(3, _count).Style.SelectionBackColor = Color.FromArgb(CInt(_color))
-                    DataGridView1.Item(3, _count).Style.SelectionForeColor = Color.FromArgb(CInt(_color))
+                    DataGridView1.Item(FONT_INDEX_COLOR, _count).Style.BackColor = Color.FromArgb(CInt(_color))
+                    DataGridView1.Item(FONT_INDEX_COLOR, _count).Style.ForeColor = Color.FromArgb(CInt(_color))
+                    DataGridView1.Item(FONT_INDEX_COLOR, _count).Style.SelectionBackColor = Color.FromArgb(CInt(_color))
+                    DataGridView1.Item(FONT_INDEX_COLOR, _count).Style.SelectionForeColor = Color.FromArgb(CInt(_color))
                 End If
             Next
 
@@ -625,7 +625,7 @@ Public Class SetUpFormDetail
                 _settingID = CType(_tmpCmd.ExecuteScalar, Integer)
 
                 If 0 = _settingID Then
-                    MessageBox.Show("登録に失敗しました。", _
+                    MessageBox.Show(MSG_FORM_FONT_REG_FAILED, _
                         TITLE_FONT, _
                             MessageBoxButtons.OK, _
                                 MessageBoxIcon.Information)
@@ -689,7 +689,7 @@ Public Class SetUpFormDetail
 
             If System.Windows.Forms.DialogResult.No = _
                 MessageBox.Show(DataGridView1.Item(FONT_INDEX_NAME, _
-                                    _tmpRowNumber).Value & "を削除してもよろしいですか？", _
+                                    _tmpRowNumber).Value & MSG_FORM_FONT_DEL_CONFIRM, _
                          TITLE_FONT, _
                             MessageBoxButtons.YesNo, _
                                 MessageBoxIcon.Information) Then
@@ -706,7 +706,7 @@ Public Class SetUpFormDetail
                 _dB.CloseConnection(_tmpCmd)
 
                 If 0 = _affectedRowCount Then
-                    MessageBox.Show("削除に失敗しました。", _
+                    MessageBox.Show(MSG_FORM_FONT_DEL_FAILED, _
                         TITLE_FONT, _
                             MessageBoxButtons.OK, _
                                 MessageBoxIcon.Information)
@@ -1459,7 +1459,7 @@ Public Class SetUpFormDetail
                 _settingID = CType(_tmpCmd.ExecuteScalar, Integer)
 
                 If 0 = _settingID Then
-                    MessageBox.Show("登録に失敗しました。", _
+                    MessageBox.Show(MSG_FORM_PAGE_REG_FAILED, _
                         TITLE_PAGE, _
                             MessageBoxButtons.OK, _
                                 MessageBoxIcon.Information)
@@ -1518,7 +1518,7 @@ Public Class SetUpFormDetail
 
             If System.Windows.Forms.DialogResult.No = _
                 MessageBox.Show(DataGridView2.Item(PAGE_INDEX_SIZE_NAME, _
-                                    _tmpRowNumber).Value & "を削除してもよろしいですか？", _
+                                    _tmpRowNumber).Value & MSG_FORM_PAGE_DEL_CONFIRM, _
                          TITLE_PAGE, _
                             MessageBoxButtons.YesNo, _
                                 MessageBoxIcon.Information) Then
@@ -1534,7 +1534,7 @@ Public Class SetUpFormDetail
                 _dB.CloseConnection(_tmpCmd)
 
                 If 0 = _affectedRowCount Then
-                    MessageBox.Show("削除に失敗しました。", _
+                    MessageBox.Show(MSG_FORM_PAGE_DEL_FAILED, _
                         TITLE_PAGE, _
                             MessageBoxButtons.OK, _
                                 MessageBoxIcon.Information)
