@@ -868,7 +868,7 @@ Public Class SetUpForm
                     ComboBox1.Items.Clear()
                     ComboBox1.Items.Add("ローカル")
                     ComboBox1.Items.Add("サーバ　(" + chkoptpath + ")")
-                    ComboBox1.Text = CType(ComboBox1.GetItemText(ComboBox1.Items.Item(1)), String)
+                    ComboBox1.Text = ComboBox1.GetItemText(ComboBox1.Items.Item(1))
 
                 End If
 

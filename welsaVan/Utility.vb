@@ -301,10 +301,8 @@ Public Class Utility
   ''' </summary>
   ''' <remarks></remarks>
   Private Sub InitializePaperSize()
-    Dim strThisApp As String = m_ThisApp
-
     ' Unknown app names leave _PaperSize as Nothing, so callers must handle Nothing.
-    Select Case strThisApp
+    Select Case m_ThisApp
       Case APPNAME_EXCEL
         setExcelPaperSize()
       Case APPNAME_WORD
