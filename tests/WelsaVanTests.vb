@@ -70,7 +70,7 @@ Public Class WelsaVanTests
             Ctl(Of ComboBox)(f, "ComboBox1").SelectedIndex = 1
             Assert.Equal("サーバ様式", grid.Rows(0).Cells(1).Value)
             Assert.Equal({"Optional", server}, {UserValue("XLdblocation"), UserValue("XLoptionalpath")})
-            Click(f, "bntDbChange")
+            Click(f, "btnDbChange")
             Assert.Equal(server, UserValue("XLoptionalpath"))
             Ctl(Of ComboBox)(f, "ComboBox1").SelectedIndex = 0
             Assert.Equal("ローカル様式", grid.Rows(0).Cells(1).Value)

@@ -36,7 +36,7 @@ Partial Class SetUpForm
         Me.btnCopyForm = New System.Windows.Forms.Button()
         Me.btnClose = New System.Windows.Forms.Button()
         Me.btnChangeFormName = New System.Windows.Forms.Button()
-        Me.bntDbChange = New System.Windows.Forms.Button()
+        Me.btnDbChange = New System.Windows.Forms.Button()
         Me.btnEditForm = New System.Windows.Forms.Button()
         Me.ComboBox1 = New System.Windows.Forms.ComboBox()
         CType(Me.DataGridView1, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -146,16 +146,16 @@ Partial Class SetUpForm
         Me.btnChangeFormName.Text = "更新"
         Me.btnChangeFormName.UseVisualStyleBackColor = True
         '
-        'bntDbChange
+        'btnDbChange
         '
-        Me.bntDbChange.Cursor = System.Windows.Forms.Cursors.Default
-        Me.bntDbChange.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
-        Me.bntDbChange.Location = New System.Drawing.Point(325, 231)
-        Me.bntDbChange.Name = "bntDbChange"
-        Me.bntDbChange.Size = New System.Drawing.Size(75, 35)
-        Me.bntDbChange.TabIndex = 11
-        Me.bntDbChange.Text = "チェック様式DB 切り替え"
-        Me.bntDbChange.UseVisualStyleBackColor = True
+        Me.btnDbChange.Cursor = System.Windows.Forms.Cursors.Default
+        Me.btnDbChange.Font = New System.Drawing.Font("MS UI Gothic", 9.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(128, Byte))
+        Me.btnDbChange.Location = New System.Drawing.Point(325, 231)
+        Me.btnDbChange.Name = "btnDbChange"
+        Me.btnDbChange.Size = New System.Drawing.Size(75, 35)
+        Me.btnDbChange.TabIndex = 11
+        Me.btnDbChange.Text = "チェック様式DB 切り替え"
+        Me.btnDbChange.UseVisualStyleBackColor = True
         '
         'btnEditForm
         '
@@ -182,7 +182,7 @@ Partial Class SetUpForm
         Me.BackgroundImageLayout = System.Windows.Forms.ImageLayout.Center
         Me.ClientSize = New System.Drawing.Size(408, 276)
         Me.Controls.Add(Me.ComboBox1)
-        Me.Controls.Add(Me.bntDbChange)
+        Me.Controls.Add(Me.btnDbChange)
         Me.Controls.Add(Me.btnChangeFormName)
         Me.Controls.Add(Me.btnClose)
         Me.Controls.Add(Me.btnCopyForm)
@@ -213,7 +213,7 @@ Partial Class SetUpForm
     Friend WithEvents btnCopyForm As System.Windows.Forms.Button
     Friend WithEvents btnClose As System.Windows.Forms.Button
     Friend WithEvents btnChangeFormName As System.Windows.Forms.Button
-    Friend WithEvents bntDbChange As System.Windows.Forms.Button
+    Friend WithEvents btnDbChange As System.Windows.Forms.Button
     Friend WithEvents CriteriaIDDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents CriteriaNameDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents SelectFormDataGridViewTextBoxColumn As System.Windows.Forms.DataGridViewTextBoxColumn

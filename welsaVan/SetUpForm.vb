@@ -134,7 +134,7 @@ Public Class SetUpForm
             ' In a standard install the switch button and the combo are hidden. The combo still
             ' gets its items and a selection below, and that is what loads the grid.
             If appType = My.Resources.REG_APPTYPE_STD Then
-                bntDbChange.Visible = False
+                btnDbChange.Visible = False
                 ComboBox1.Visible = False
             End If
 
@@ -687,7 +687,7 @@ Public Class SetUpForm
     End Sub
 
     ''' <summary>切り替えボタンクリックイベント</summary>
-    Private Sub bntDbChange_Click(ByVal sender As Object, ByVal e As EventArgs) Handles bntDbChange.Click
+    Private Sub btnDbChange_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnDbChange.Click
         '-----------------------------------------------------------
         ' 変数の宣言
         '-----------------------------------------------------------
@@ -889,7 +889,7 @@ Public Class SetUpForm
 
                 db = New DataAccess(chkoptpath)
                 m_oUtility._ConnectionDB = chkoptpath
-                bntDbChange.Visible = True
+                btnDbChange.Visible = True
 
                 ' A client install shows server templates without add, rename, delete or copy; the
                 ' detail button stays. The local branch shows them again.
@@ -918,7 +918,7 @@ Public Class SetUpForm
                 ' separator. A folder of "D:\data\" gives "D:\data\settings.sdf".
                 db = New DataAccess(m_oUtility._AppDataFolder & Utility.DB_CONNECTION)
                 m_oUtility._ConnectionDB = m_oUtility._AppDataFolder & Utility.DB_CONNECTION
-                bntDbChange.Visible = False
+                btnDbChange.Visible = False
                 '-----------------------------------------------------------
                 'ユーザーモード表示
                 '-----------------------------------------------------------
