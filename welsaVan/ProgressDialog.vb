@@ -124,7 +124,7 @@ Public Class ProgressDialog
 
     Private Sub backgroundWorker1_ProgressChanged(ByVal sender As Object, ByVal e As ProgressChangedEventArgs)
         Dim ProgressGrpArr() As String = Nothing
-        Dim MaxStr As String = String.Empty
+        Dim BarKind As String = String.Empty
         ' ProgressPercentage carries a raw count, not a percent, and is measured against the bar's
         ' Maximum.
         Dim ProgVal As Integer = e.ProgressPercentage
@@ -141,17 +141,17 @@ Public Class ProgressDialog
             Select Case (UBound(ProgressGrpArr))
                 Case 0
                     ' A report with no maximum, or with no state at all, keeps the current one.
-                    MaxStr = ProgressGrpArr(0)   'ブック-総シート数
+                    BarKind = ProgressGrpArr(0)   'ブック-総シート数
                 Case 1
-                    MaxStr = ProgressGrpArr(0)
+                    BarKind = ProgressGrpArr(0)
                     MaxInt = CType(ProgressGrpArr(1), Integer)
 
                 Case 2
-                    MaxStr = ProgressGrpArr(0)
+                    BarKind = ProgressGrpArr(0)
                     MaxInt = CType(ProgressGrpArr(1), Integer)
                     LabelStr = ProgressGrpArr(2)
             End Select
-            Select Case MaxStr
+            Select Case BarKind
                 Case "B"
                     ' A negative maximum keeps the current one, so "C:-1" moves only the cell
                     ' bar's value.
