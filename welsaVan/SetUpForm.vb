@@ -39,10 +39,9 @@ Public Class SetUpForm
     '様式設定コピー時メッセージ
     Private Const TITLE As String = "様式名称"
     ''' <summary>
-    ''' This is appended to copied template names and quoted in the copy messages, not used as a
-    ''' window title.
+    ''' This is appended to copied template names and quoted in the copy messages.
     ''' </summary>
-    Private Const TITLE_FORM_COP_CONFIRM As String = "コピー"
+    Private Const FORM_COPY_SUFFIX As String = "コピー"
     Private Const MSG_FORM_REG_CONFIRM As String = "新しいチェック様式を登録しますか？"
     Private Const MSG_FORM_REG_FAILED As String = "登録に失敗しました。"
     Private Const MSG_FORM_REG_SELECT As String = "詳細設定を行う様式名称を選択してください。"
@@ -603,7 +602,7 @@ Public Class SetUpForm
             '-----------------------------------------------------------
             'FormをDataGridView1から取得
             '-----------------------------------------------------------
-            Form = CType(Me.DataGridView1(1, idx).Value & TITLE_FORM_COP_CONFIRM, String)
+            Form = CType(Me.DataGridView1(1, idx).Value & FORM_COPY_SUFFIX, String)
             If Form.Length > NAME_MAX_LENGTH Then
                 MessageBox.Show(MSG_FORM_LIMIT, MSG_TITLE, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Exit Sub
@@ -614,7 +613,7 @@ Public Class SetUpForm
             '　様式名称が被った場合、警告を表示し、処理を終了します。
             '-----------------------------------------------------------
             For Each row In DataGridView1.Rows
-                ' The copy name is the source name plus TITLE_FORM_COP_CONFIRM, so "A" becomes
+                ' The copy name is the source name plus FORM_COPY_SUFFIX, so "A" becomes
                 ' "Aコピー". Copies are not numbered, so a second copy of the same template stops
                 ' here until the first copy is renamed.
                 If Form = DataGridView1(1, row.Index).Value Then
