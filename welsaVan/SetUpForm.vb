@@ -698,7 +698,7 @@ Public Class SetUpForm
             '-----------------------------------------------------------
             ' ファイルを開くダイアログ ボックスを表示
             '-----------------------------------------------------------
-            strFileName = m_oUtility.ShowFileDialog("settings.sdf", "c:\", "SDFファイル(*.sdf;*.sdf)|*.sdf;*.sdf|すべてのファイル(*.*)|*.*", "チェック様式ファイルを選択してください", Utility.DIALOG_OPEN)
+            strFileName = m_oUtility.ShowFileDialog(Utility.DB_CONNECTION, "c:\", "SDFファイル(*.sdf;*.sdf)|*.sdf;*.sdf|すべてのファイル(*.*)|*.*", "チェック様式ファイルを選択してください", Utility.DIALOG_OPEN)
 
             '-----------------------------------------------------------
             ' チェック様式ファイルを選択されたか?
@@ -842,7 +842,7 @@ Public Class SetUpForm
                     '-----------------------------------------------------------
                     ' ファイルを開くダイアログ ボックスを表示
                     '-----------------------------------------------------------
-                    chkoptpath = m_oUtility.ShowFileDialog("settings.sdf", "c:\", "SDFファイル(*.sdf;*.sdf)|*.sdf;*.sdf|すべてのファイル(*.*)|*.*", "チェック様式ファイルを選択してください", Utility.DIALOG_OPEN)
+                    chkoptpath = m_oUtility.ShowFileDialog(Utility.DB_CONNECTION, "c:\", "SDFファイル(*.sdf;*.sdf)|*.sdf;*.sdf|すべてのファイル(*.*)|*.*", "チェック様式ファイルを選択してください", Utility.DIALOG_OPEN)
 
                     If chkoptpath = "" Then
                         ' If the stored type is still local, GridDisplay puts the combo back on
