@@ -833,7 +833,7 @@ Public Class SetUpFormDetail
         Dim _Size As Double
 
         '--フォントサイズ（グリッド）用
-        Dim _forToSize As Double
+        Dim _gridSize As Double
 
         '--フォント色（入力値）用
         Dim _formColor As Long
@@ -844,7 +844,7 @@ Public Class SetUpFormDetail
         '--グリッドの行
         Dim _tmpGridRow As DataGridViewRow = Nothing
         _Size = -1
-        _forToSize = -1
+        _gridSize = -1
 
         'フォント色初期設定
         _formColor = Color.Lavender.ToArgb()
@@ -866,12 +866,12 @@ Public Class SetUpFormDetail
 
             For Each _tmpGridRow In DataGridView1.Rows
 
-                _forToSize = -1
+                _gridSize = -1
 
                 ' A null cell's Value.ToString() is empty, so a null size stays -1.
                 If Not "" = Trim(DataGridView1.Item(FONT_INDEX_SIZE, _tmpGridRow.Index).Value.ToString()) Then
                     If IsNumeric(StrConv(DataGridView1.Item(FONT_INDEX_SIZE, _tmpGridRow.Index).Value.ToString, vbNarrow, 0)) Then
-                        _forToSize = Double.Parse(StrConv(DataGridView1.Item(FONT_INDEX_SIZE, _tmpGridRow.Index).Value.ToString, vbNarrow, 0))
+                        _gridSize = Double.Parse(StrConv(DataGridView1.Item(FONT_INDEX_SIZE, _tmpGridRow.Index).Value.ToString, vbNarrow, 0))
                     End If
                 End If
 
@@ -888,7 +888,7 @@ Public Class SetUpFormDetail
                 ' default of -1. For an update, the edited row's own ID excludes it, so saving it
                 ' unchanged is not reported as a duplicate.
                 If DataGridView1.Item(FONT_INDEX_NAME, _tmpGridRow.Index).Value.ToString = cmbFont.Text _
-                    And _forToSize = _Size And _tmpColor = _formColor _
+                    And _gridSize = _Size And _tmpColor = _formColor _
                         And DataGridView1.Item(FONT_INDEX_ID, _tmpGridRow.Index).Value <> nFontID Then
 
                     MessageBox.Show(MSG_FORM_FONT_SAME, _
