@@ -49,10 +49,10 @@ Public Class FontCheck
     ' -エラー DO NOT USE 0 AND 10-
     Private Const ERR_ABORT As Integer = 0
     ''' <summary>
-    ''' Font errors are in the 200 range and field errors in the 400 range. ERR_NOMAL means no
+    ''' Font errors are in the 200 range and field errors in the 400 range. ERR_NORMAL means no
     ''' violation and ERR_ABORT means the user stopped.
     ''' </summary>
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
     Private Const ERR_FONT As Integer = 200
     Private Const ERR_FONT_SIZE As Integer = 210
     Private Const ERR_FONT_COLOR As Integer = 220
@@ -210,7 +210,7 @@ Public Class FontCheck
     '履歴：2010/04/07 新規作成
     '-----------------------------------------------------------------------------
     Public Function FontCheckControl() As Integer
-        FontCheckControl = ERR_NOMAL
+        FontCheckControl = ERR_NORMAL
         Try
             '   起動中のWordのドキュメントの数 <- 0の時終了
             If Globals.ThisAddIn.Application.Documents.Count < 1 Then
@@ -269,12 +269,12 @@ Public Class FontCheck
 
 
     Private Function FontCheckUniqe() As Integer    ' 20100528 ADD
-        FontCheckUniqe = ERR_NOMAL
+        FontCheckUniqe = ERR_NORMAL
 
         Try
             ' Each pass returns the next violation after the current selection, and the loop keeps
             ' going while FontErrDisplay returns True. That happens only when the user chooses to
-            ' continue after a violation; ERR_NOMAL and ERR_ABORT both end the loop.
+            ' continue after a violation; ERR_NORMAL and ERR_ABORT both end the loop.
             Do
                 FontCheckUniqe = FontCheckTransaction()
                 If False = FontErrDisplay(FontCheckUniqe) Then
@@ -307,7 +307,7 @@ Public Class FontCheck
         Dim bStoryStart As Boolean = False          'ストーリーの開始終了
         Dim bStoryEnd As Boolean = False            '範囲選択時の末尾
         Dim bStartFirst As Boolean = False          ' 20100528 ADD
-        Dim nResult As Integer = ERR_NOMAL          'チェック結果
+        Dim nResult As Integer = ERR_NORMAL          'チェック結果
         Dim nMessage As Integer                     'メッセージ返り値
         Try
             'アクティブウィンドウの選択範囲を取得
@@ -318,7 +318,7 @@ Public Class FontCheck
 
             'ストーリー単位のループ
             For Each oStoryRang In m_oDoc.StoryRanges
-                nResult = ERR_NOMAL
+                nResult = ERR_NORMAL
                 ' Stories before the one that contains the selection are skipped. In the
                 ' containing story, the start is moved to the selection end so that characters
                 ' already reviewed are not reported again.
@@ -339,7 +339,7 @@ Public Class FontCheck
                     m_storyName = GetStoryName(CInt(oStoryRang.StoryType)) ' 20101012 ADD
                 End If
                 '   ストーリーのフォントに不適切な外字以外の文字が含まれていた場合抜け
-                If ERR_NOMAL <> nResult Then
+                If ERR_NORMAL <> nResult Then
                     Exit Function
                 End If
 
@@ -359,7 +359,7 @@ Public Class FontCheck
                         nResult = FontCheckTransactionAtStory(oStoryRang, bStartFirst, bStoryEnd, oSelRang)
                         m_storyName = GetStoryName(CInt(oStoryRang.StoryType))
                     End If
-                    If ERR_NOMAL <> nResult Then
+                    If ERR_NORMAL <> nResult Then
                         Exit Function
                     End If
                 Loop
@@ -372,7 +372,7 @@ Public Class FontCheck
                     For Each character In shape.TextFrame.TextRange.Characters
                         nResult = FontCheckTransactionAtCharacter(character)
                         '   置換が１つでもあった場合抜ける
-                        If ERR_NOMAL <> nResult Then
+                        If ERR_NORMAL <> nResult Then
                             shape.TextFrame.TextRange.Select()
                             character.GoTo() : character.Select()
                             '   エラー種類別処理
@@ -395,7 +395,7 @@ Public Class FontCheck
             Else
                 'ストーリー単位のループ
                 For Each oStoryRang In m_oDoc.StoryRanges
-                    nResult = ERR_NOMAL                 'チェック結果
+                    nResult = ERR_NORMAL                 'チェック結果
                     bStartFirst = False
                     bStoryEnd = False
 
@@ -417,7 +417,7 @@ Public Class FontCheck
                     m_storyName = GetStoryName(CInt(oStoryRang.StoryType)) ' 20101012 ADD
 
                     '   エラー発生もしくは選択範囲の終端までたどり着いた場合
-                    If (ERR_NOMAL <> nResult) Or (True = bStoryEnd) Then
+                    If (ERR_NORMAL <> nResult) Or (True = bStoryEnd) Then
                         Exit Function
                     End If
 
@@ -436,7 +436,7 @@ Public Class FontCheck
 
                         m_storyName = GetStoryName(CInt(oStoryRang.StoryType))
 
-                        If (ERR_NOMAL <> nResult) Or (True = bStoryEnd) Then
+                        If (ERR_NORMAL <> nResult) Or (True = bStoryEnd) Then
                             Exit Function
                         End If
                     Loop
@@ -473,7 +473,7 @@ Public Class FontCheck
         As Integer
 
         Dim oCharacter As Microsoft.Office.Interop.Word.Range    '段落内文字カウンタ
-        Dim nResult As Integer = ERR_NOMAL                        'チェック結果
+        Dim nResult As Integer = ERR_NORMAL                        'チェック結果
         Dim oFont As Microsoft.Office.Interop.Word.Font          '箇所別フォント情報
         Dim oParagraph As Microsoft.Office.Interop.Word.Paragraph     '段落情報
         Dim sText As String                                      ' 段落内文字列
@@ -484,7 +484,7 @@ Public Class FontCheck
                 oFont = oParagraph.Range.Font
                 sText = oParagraph.Range.Text                       ' 段落内文字列
 
-                nResult = ERR_NOMAL
+                nResult = ERR_NORMAL
                 ' 20100528 ADD BEGIN
                 If (bStart Or bEnd) And (startSelRang.End >= oParagraph.Range.Start And startSelRang.End <= oParagraph.Range.End) Then
                     Dim tempRange As Microsoft.Office.Interop.Word.Range = oParagraph.Range
@@ -496,7 +496,7 @@ Public Class FontCheck
                     For Each oCharacter In (tempRange.Characters)
                         nResult = FontCheckTransactionAtCharacter(oCharacter)
                         '   違反の場合
-                        If ERR_NOMAL <> nResult Then
+                        If ERR_NORMAL <> nResult Then
                             oCharacter.GoTo() : oCharacter.Select()
                             Exit Function
                         End If
@@ -511,12 +511,12 @@ Public Class FontCheck
                     '   フォントチェック DBレコードを参照する
                     nResult = FontCheckDBCollation(oFont.Name, oFont)
                 End If
-                If ERR_NOMAL <> nResult Then
+                If ERR_NORMAL <> nResult Then
                     For Each oCharacter In (oParagraph.Range.Characters)
                         '   フォントチェック文字単位
                         nResult = FontCheckTransactionAtCharacter(oCharacter)
                         '   違反の場合
-                        If ERR_NOMAL <> nResult Then
+                        If ERR_NORMAL <> nResult Then
                             oParagraph.Range.Select()
                             oCharacter.GoTo() : oCharacter.Select()
                             Exit Function
@@ -551,7 +551,7 @@ Public Class FontCheck
             Select Case nResult
                 Case ERR_ABORT
                     bContinue = False
-                Case ERR_NOMAL
+                Case ERR_NORMAL
                     m_yesno = MsgBox(MSG_FONTCHK_FIN & vbCrLf & MSG_FONTCHK_ERR_NOT_EXISTS, MsgBoxStyle.Information, MSG_TITLE)
                     bContinue = False
                 Case ERR_FIELD_FONT, ERR_FIELD_FONT_ASCII, _
@@ -815,7 +815,7 @@ Public Class FontCheck
     Private Function FontCheckBatchAtStory(ByVal storyRanges As Microsoft.Office.Interop.Word.Range) As Integer
 
         Dim oCharacter As Microsoft.Office.Interop.Word.Range    '段落内文字カウンタ
-        Dim nResult As Integer = ERR_NOMAL           'チェック結果
+        Dim nResult As Integer = ERR_NORMAL           'チェック結果
         Dim oFont As Microsoft.Office.Interop.Word.Font          '箇所別フォント情報
         Dim oParagraph As Microsoft.Office.Interop.Word.Paragraph     '段落情報
         Dim sText As String = String.Empty          ' 段落内文字列
@@ -830,7 +830,7 @@ Public Class FontCheck
             '       段落ループ
             For Each oParagraph In storyRanges.Paragraphs
 
-                nResult = ERR_NOMAL
+                nResult = ERR_NORMAL
 
                 'キャンセル処理
                 If True = m_bw.CancellationPending Then
@@ -852,12 +852,12 @@ Public Class FontCheck
                     '   フォントチェック DBレコードを参照する
                     nResult = FontCheckDBCollation(oFont.Name, oFont)
                 End If
-                If ERR_NOMAL <> nResult Then
+                If ERR_NORMAL <> nResult Then
                     For Each oCharacter In (oParagraph.Range.Characters)
                         '   フォントチェック文字単位
                         nResult = FontCheckTransactionAtCharacter(oCharacter)
                         '   違反の場合
-                        If ERR_NOMAL <> nResult Then
+                        If ERR_NORMAL <> nResult Then
                             SetHighlight(oCharacter, nResult)
                         End If
                         sbarcntchar = sbarcntchar + 1
@@ -881,7 +881,7 @@ Public Class FontCheck
     ' 20100415 ADD END
 
     Private Function FontCheckAll() As Integer
-        FontCheckAll = ERR_NOMAL
+        FontCheckAll = ERR_NORMAL
         Dim progressDialog1 As welsaVan.ProgressDialog = Nothing
         Try
             ' After SaveAs, the open document refers to the copy's file, so the highlights added
@@ -942,12 +942,12 @@ Public Class FontCheck
     '-----------------------------------------------------------------------------
     Private Function FontCheckBatch(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) As Integer
         Dim oStoryRang As Microsoft.Office.Interop.Word.Range   'ストーリー取得用
-        Dim nResult As Integer = ERR_NOMAL                      'チェック結果
+        Dim nResult As Integer = ERR_NORMAL                      'チェック結果
         Dim barcntStory As Long = 1                      ' バーカウンタ
         Dim barmaxStory As Long                          ' バーカウンタMAX
 
-        nResult = ERR_NOMAL
-        FontCheckBatch = ERR_NOMAL
+        nResult = ERR_NORMAL
+        FontCheckBatch = ERR_NORMAL
 
         Try
 
@@ -996,7 +996,7 @@ Public Class FontCheck
                     For Each character In shape.TextFrame.TextRange.Characters
                         nResult = FontCheckTransactionAtCharacter(character)
                         '   違反があった場合蛍光ペンを付加する
-                        If ERR_NOMAL <> nResult Then
+                        If ERR_NORMAL <> nResult Then
                             SetHighlight(character, nResult)
                         End If
                     Next
@@ -1217,7 +1217,7 @@ Public Class FontCheck
     '履歴：2010/04/15 MOD
     '-----------------------------------------------------------------------------
     Private Function FontCheckTransactionAtCharacter(ByVal character As Microsoft.Office.Interop.Word.Range) As Integer
-        Dim _nResult As Integer = ERR_NOMAL ' エラー種別
+        Dim _nResult As Integer = ERR_NORMAL ' エラー種別
         Dim _oFont As Microsoft.Office.Interop.Word.Font                               ' 作業用フォント
         Dim _sCharacterName As String                   ' 作業用文字
         Dim namcode As Integer                          ' 作業用フォント比較 ascii
@@ -1245,7 +1245,7 @@ Public Class FontCheck
                         _nResult = FontCheckDBCollation(_oFont.Name, _oFont)
                         ' Inside a field, every kind of failure is collapsed into ERR_FIELD_FONT,
                         ' so the size and colour detail is lost for field text.
-                        If ERR_NOMAL <> _nResult Then
+                        If ERR_NORMAL <> _nResult Then
                             _nResult = ERR_FIELD_FONT
                         End If
                     ElseIf ("" <> _oFont.NameAscii) And ("" <> _oFont.NameFarEast) Then
@@ -1259,7 +1259,7 @@ Public Class FontCheck
                         ElseIf ERR_FONT = namcode And ERR_FONT = namefarcode Then
                             _nResult = ERR_FIELD_FONT_BOTH
                         Else
-                            _nResult = ERR_NOMAL
+                            _nResult = ERR_NORMAL
                         End If
                     Else
                         '   空の場合 "取得できなかった情報"
@@ -1268,7 +1268,7 @@ Public Class FontCheck
                 End If
             Else
                 '   空白を対象外とする場合  現在対象外とする
-                _nResult = ERR_NOMAL
+                _nResult = ERR_NORMAL
             End If
         Catch ex As Exception
             Throw ex
@@ -1293,7 +1293,7 @@ Public Class FontCheck
     Private Function FontCheckDBCollation(ByVal Font_Name As String, _
                                           ByVal Font As Microsoft.Office.Interop.Word.Font) _
         As Integer
-        Dim _nResult As Integer = ERR_NOMAL
+        Dim _nResult As Integer = ERR_NORMAL
         Dim cb As Byte
         Dim cg As Byte
         Dim cr As Byte
@@ -1323,7 +1323,7 @@ Public Class FontCheck
                     And SizeMatching(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontSize"), CDec(Font.Size)) _
                     And ColorMatching(IIf(IsDBNull(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontColor")), DBNull.Value, RGB(cr, cg, cb)), CDec(Font.Color))) _
                         Then
-                    _nResult = ERR_NOMAL
+                    _nResult = ERR_NORMAL
                     Exit Function
                 End If
             Next

@@ -38,7 +38,7 @@ Public Class FontchkWord
     ''' 正常終了
     ''' </summary>
     ''' <remarks></remarks>
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
 
     ''' <summary>
     ''' フォント再検索メッセージ
@@ -327,7 +327,7 @@ FONT_CHK_W:
     ''' <param name="storyRanges">文書範囲</param>
     Private Function FontNameAtStory(ByVal storyRanges As Word.Range, ByRef DIC As Dictionary(Of String, String)) As Integer
 
-        Dim iret As Integer = ERR_NOMAL
+        Dim iret As Integer = ERR_NORMAL
 
         Dim val As Object
         Dim i As Long
@@ -341,7 +341,7 @@ FONT_CHK_W:
             pbstoryvalue = 0
             ParaCount = storyRanges.Paragraphs.Count    'パラグラフ数 プログレス表示用
             For Each paragraph In storyRanges.Paragraphs
-                iret = ERR_NOMAL
+                iret = ERR_NORMAL
                 pbvaluemax = 0
 
                 '定数
@@ -456,7 +456,7 @@ FONT_CHK_W:
     ''' <param name="e"></param>
     Private Sub FontCheckw(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
         Dim storyRanges As Word.Range
-        Dim err_cd As Integer = ERR_NOMAL
+        Dim err_cd As Integer = ERR_NORMAL
         Dim pbvalue As Long
         Dim storycountmax As Long
 
@@ -510,7 +510,7 @@ FONT_CHK_W:
     ''' <param name="storyRanges">文書範囲</param>
     Private Function FontCheckAtStory(ByVal storyRanges As Word.Range) As Integer
 
-        Dim iret As Integer = ERR_NOMAL
+        Dim iret As Integer = ERR_NORMAL
         Dim paragraph As Word.Paragraph
         Dim range As Word.Range
         Dim val As Object
@@ -533,7 +533,7 @@ FONT_CHK_W:
             FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvalue, FontCheckC.GetStoryName(storyRanges.StoryType))
             For Each paragraph In storyRanges.Paragraphs
 
-                iret = ERR_NOMAL
+                iret = ERR_NORMAL
                 pbstoryvalue = 0
                 pbstoryvaluemax = paragraph.Range.Characters.Count
 
@@ -630,7 +630,7 @@ FONT_CHK_W:
     ''' ヘッダーかフッターのテキストボックス内のチェック .ヘッダー決めうち
     ''' </summary>  
     Private Function FontCheckAtHeaderTBox() As Integer
-        Dim iret As Integer = ERR_NOMAL
+        Dim iret As Integer = ERR_NORMAL
         Dim stry As Word.Shape
         Dim pob As Object
         Dim DValue As Object

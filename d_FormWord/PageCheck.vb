@@ -23,10 +23,10 @@ Public Class PageCheck
     '定数値
     Private Const MSG_TITLE As String = "ページ設定チェック"
     ''' <summary>
-    ''' ERR_NOMAL means the section matched an allowed page setting, and ERR_PAGE means it did
+    ''' ERR_NORMAL means the section matched an allowed page setting, and ERR_PAGE means it did
     ''' not.
     ''' </summary>
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
     Private Const ERR_PAGE As Integer = 300
 
     '共通戻り
@@ -66,9 +66,9 @@ Public Class PageCheck
     End Sub
 
     Public Function Execute() As Integer
-        ' The early exits below still return ERR_NOMAL, so a caller cannot tell them apart
+        ' The early exits below still return ERR_NORMAL, so a caller cannot tell them apart
         ' from a check that found no violation.
-        Dim iRet As Integer = ERR_NOMAL
+        Dim iRet As Integer = ERR_NORMAL
         Try
             If Globals.ThisAddIn.Application.Documents.Count < 1 Then
                 MsgBox(MSG_ERR_FILE_NOTHING, MsgBoxStyle.Information, MSG_TITLE)
@@ -101,7 +101,7 @@ Public Class PageCheck
     End Function
 
     Private Function Check() As Integer
-        Dim iRet As Integer = ERR_NOMAL
+        Dim iRet As Integer = ERR_NORMAL
         Try
             Dim oSection As Word.Section
             Dim bFound As Boolean
@@ -119,7 +119,7 @@ Public Class PageCheck
                     ' iRet keeps the result of the last section checked, and that is what
                     ' Check returns.
                     iRet = CheckDBCollation(oSection.PageSetup)
-                    If ERR_NOMAL <> iRet Then
+                    If ERR_NORMAL <> iRet Then
                         bFound = True
                         oSection.Range.Select()
                         ' Answering No on any violation leaves both the section loop and the
@@ -154,7 +154,7 @@ Public Class PageCheck
         Dim iOrientation As Integer
         Dim iPaperSize As Integer = -1
         iOrientation = -1
-        Dim iRet As Integer = ERR_NOMAL
+        Dim iRet As Integer = ERR_NORMAL
         Try
             ' m_Margin is replaced for every section, and ErrDisplay prints these values.
             ' ErrDisplay must therefore run right after this call, for the same section.
@@ -186,7 +186,7 @@ Public Class PageCheck
                     And Size_Match(m_PagedataSet.Tables(0).Rows(idx).Item("RightMargin"), m_Margin._Right) _
                     And Size_Match(m_PagedataSet.Tables(0).Rows(idx).Item("HeaderMargin"), m_Margin._Header) _
                     And Size_Match(m_PagedataSet.Tables(0).Rows(idx).Item("FooterMargin"), m_Margin._Footer) Then
-                    iRet = ERR_NOMAL
+                    iRet = ERR_NORMAL
                     Return iRet
                 End If
             Next
