@@ -112,7 +112,7 @@ Public Class FontchkWord
                     End If
                     With Me.FontForm.DataGridView1
                         hindex = .Rows.Add()
-                        .Rows(hindex).Cells(0).Value = Ribbon.ChecBox(i)
+                        .Rows(hindex).Cells(0).Value = Ribbon.CheckBox(i)
                         .Rows(hindex).Cells(1).Value = Ribbon.Fontnametbl(i)
                         ' The selection colour is set equal to the back colour so that a selected
                         ' cell still shows its assigned colour.
@@ -172,7 +172,7 @@ FONT_CHK_W:
             If j > 99 Then
                 Exit For
             End If
-            Ribbon.ChecBox(j) = FontForm.DataGridView1.Rows(j).Cells(0).Value
+            Ribbon.CheckBox(j) = FontForm.DataGridView1.Rows(j).Cells(0).Value
             Ribbon.Fontnametbl(j) = FontForm.DataGridView1.Rows(j).Cells(1).Value
             Ribbon.Colortbl(j) = FontForm.DataGridView1.Rows(j).Cells(2).Style.BackColor
             Ribbon.ColorNotbl(j) = FontForm.DataGridView1.Rows(j).Cells(3).Value

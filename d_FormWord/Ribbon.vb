@@ -17,7 +17,7 @@ Public Class Ribbon
     ''' Each table is declared with an upper bound of 100, so it holds 101 entries (0 to 100).
     ''' The tables are shared by every Ribbon instance.
     ''' </summary>
-    Public Shared ChecBox(100) As Boolean
+    Public Shared CheckBox(100) As Boolean
     Public Shared Fontnametbl(100) As String
     Public Shared Colortbl(100) As Drawing.Color
     Public Shared ColorNotbl(100) As Integer

@@ -141,7 +141,7 @@ Public Class WordTests
         End Using
         Assert.Equal({"社外秘=6", "v1=6", "版=4", "月次報告書=3", "PC=6", "重要=7", "第二章=3"}, Marks(doc))
         Assert.Equal({"Arial", "ＭＳ ゴシック", "ＭＳ 明朝", "Times New Roman"}, Ribbon.Fontnametbl.Take(Ribbon.DGridCount))
-        Assert.Equal({True, True, False, False}, Ribbon.ChecBox.Take(4))
+        Assert.Equal({True, True, False, False}, Ribbon.CheckBox.Take(4))
         Assert.Equal({6, 3}, Ribbon.ColorNotbl.Take(2))
     End Sub
 
