@@ -83,8 +83,8 @@ Public Class FontCheck
     ' 20100415 ADD END
     ' -コピーファイル共通部分 just for .doc----------------------------
     Private Const COPYFILE_MAX As Integer = 256                  ' コピーファイルの最大数
-    Private Const COPYFILE_NAMEHEDER As String = "ﾌｫﾝﾄﾁｪｯｸ" ' （フォントチェック)
-    Private Const DLG_EXTENTION_FILTER As String = _
+    Private Const COPYFILE_NAMEHEADER As String = "ﾌｫﾝﾄﾁｪｯｸ" ' （フォントチェック)
+    Private Const DLG_EXTENSION_FILTER As String = _
         "Word 文書(*.doc;*.docx)|*.doc;*.docx|すべてのファイル(*.*)|*.*"
     Private Const DLG_TITLE_NAME As String = "名前を付けて保存"
     ' -違反表示-------------------------------------------------------
@@ -129,16 +129,16 @@ Public Class FontCheck
     Private Const MSG_FONTCHK_ALL_CONFIRM As String = _
         "文書内を全てチェックするのに時間がかかることが予想されます。" & vbCrLf & _
         "処理が終了するまでしばらくお待ちください。"
-    Private Const MSG_HIGHLIGHT_CLAER_CONFIRM As String = "なお、フォント一括チェック前に、文書内の蛍光ペンをクリアしますか？"
+    Private Const MSG_HIGHLIGHT_CLEAR_CONFIRM As String = "なお、フォント一括チェック前に、文書内の蛍光ペンをクリアしますか？"
     Private Const MSG_SAVEDOCUMENT_CONFIRM As String = "対象の文書は変更されています。" & vbCrLf & "今すぐ保存して実行しますか？"
     Private Const MSG_READONLY_CONFIRM As String = _
         " は読み取り専用です。" & vbCrLf & "［名前を付けて保存］でファイルを保存してから、再度実行してください。"
 
     '   チェック結果_ユニーク関連
-    Private Const MSG_RESULET_SAVEAS_CONFIRM As String = "本機能はチェックされた文字を色文字で表示し別ファイルに保存します。" & vbCrLf & _
+    Private Const MSG_RESULT_SAVEAS_CONFIRM As String = "本機能はチェックされた文字を色文字で表示し別ファイルに保存します。" & vbCrLf & _
                                               "チェック結果を別ファイルに保存しチェックを実行しますか？" & vbCrLf
 
-    Private Const MSG_RESULET_SAVEAS_FILEMAX_CONFIRM As String = _
+    Private Const MSG_RESULT_SAVEAS_FILEMAX_CONFIRM As String = _
         "１つのファイルのチェックファイル制限数を越えました。" & vbCrLf & _
         "フォルダ内のチェックファイルを削除してください。"
 
@@ -243,7 +243,7 @@ Public Class FontCheck
             ' check with highlighting.
             If UNI_CHECK = m_Check Then ' 1:ユニーク
                 '   フォントチェック処理
-                FontCheckControl = FontCheckUniqe()
+                FontCheckControl = FontCheckUnique()
             Else
                 ' 一括チェック制御
                 FontCheckControl = FontCheckAll()
@@ -268,23 +268,23 @@ Public Class FontCheck
     '-----------------------------------------------------------------------------
 
 
-    Private Function FontCheckUniqe() As Integer    ' 20100528 ADD
-        FontCheckUniqe = ERR_NORMAL
+    Private Function FontCheckUnique() As Integer    ' 20100528 ADD
+        FontCheckUnique = ERR_NORMAL
 
         Try
             ' Each pass returns the next violation after the current selection, and the loop keeps
             ' going while FontErrDisplay returns True. That happens only when the user chooses to
             ' continue after a violation; ERR_NORMAL and ERR_ABORT both end the loop.
             Do
-                FontCheckUniqe = FontCheckTransaction()
-                If False = FontErrDisplay(FontCheckUniqe) Then
+                FontCheckUnique = FontCheckTransaction()
+                If False = FontErrDisplay(FontCheckUnique) Then
                     Exit Do
                 End If
             Loop
         Catch ex As Exception
             Throw ex
         Finally
-            FontCheckUniqe = FontCheckUniqe
+            FontCheckUnique = FontCheckUnique
         End Try
     End Function
 
@@ -329,7 +329,7 @@ Public Class FontCheck
                     bStartFirst = True
                     nResult = FontCheckTransactionAtStory(oStoryRang, bStartFirst, bStoryEnd, oSelRang)
                     ' The story name is stored before any early exit, so the message that
-                    ' FontCheckUniqe shows afterwards names the story where the violation was
+                    ' FontCheckUnique shows afterwards names the story where the violation was
                     ' found.
                     m_storyName = GetStoryName(CInt(oStoryRang.StoryType)) ' 20101012 ADD
                 ElseIf True = bStoryStart Then
@@ -1128,7 +1128,7 @@ Public Class FontCheck
                 m_oDoc.Save()
             End If
 
-            m_yesno = MsgBox(MSG_RESULET_SAVEAS_CONFIRM, _
+            m_yesno = MsgBox(MSG_RESULT_SAVEAS_CONFIRM, _
                          MsgBoxStyle.Question + MsgBoxStyle.YesNo, _
                          MSG_TITLE)
 
@@ -1161,7 +1161,7 @@ Public Class FontCheck
                 m_FormName = ""
             End If
             ' 2010/05/28 MOD ファイル重複対応
-            If COPYFILE_NAMEHEDER = Left(orgFilename, Len(COPYFILE_NAMEHEDER)) And _
+            If COPYFILE_NAMEHEADER = Left(orgFilename, Len(COPYFILE_NAMEHEADER)) And _
                 0 <> InStr(orgFilename, " ～ ") Then
                 orgFilename = Mid(orgFilename, InStr(orgFilename, " ～ ") + 3)
             End If
@@ -1169,11 +1169,11 @@ Public Class FontCheck
             fullpathname = dirpath
             For iFilecount = 1 To COPYFILE_MAX
                 If 1 = iFilecount Then
-                    filename = COPYFILE_NAMEHEDER & pattern & m_FormName & " ～ " & orgFilename
+                    filename = COPYFILE_NAMEHEADER & pattern & m_FormName & " ～ " & orgFilename
                 Else
                     ' Str puts a leading space before a positive number, so the second candidate
                     ' is "<header>_<form> ( 2) ～ report.doc".
-                    filename = COPYFILE_NAMEHEDER & pattern & m_FormName & " (" & Str(iFilecount) & ") ～ " & orgFilename
+                    filename = COPYFILE_NAMEHEADER & pattern & m_FormName & " (" & Str(iFilecount) & ") ～ " & orgFilename
                 End If
                 fullpathname = dirpath & filename
                 '   アクセスを試みる http://msdn.microsoft.com/ja-jp/library/09f4kc8e.aspx
@@ -1184,12 +1184,12 @@ Public Class FontCheck
             ' 4.置き換え先のファイル名を取得する（文字列を返す）
             '      - 既存のファイル名に重複がある場合は、重複しないまでカウントアップする
             If COPYFILE_MAX < iFilecount Then
-                MsgBox(MSG_RESULET_SAVEAS_FILEMAX_CONFIRM, MsgBoxStyle.Information, MSG_TITLE)
+                MsgBox(MSG_RESULT_SAVEAS_FILEMAX_CONFIRM, MsgBoxStyle.Information, MSG_TITLE)
                 Exit Function
             End If
 
             ' 7.「名前を付けてコピーしたファイル」の保存先フォルダ：選択されたフォルダを保存する
-            dispname = m_oUtility.ShowFileDialog(filename, System.IO.Path.GetDirectoryName(fullpathname), DLG_EXTENTION_FILTER, DLG_TITLE_NAME, 1)    ' 20100528 MOD
+            dispname = m_oUtility.ShowFileDialog(filename, System.IO.Path.GetDirectoryName(fullpathname), DLG_EXTENSION_FILTER, DLG_TITLE_NAME, 1)    ' 20100528 MOD
             ' 2010/05/28 ADD
             If "" <> dispname Then
                 m_oDoc.SaveAs(dispname)

@@ -49,7 +49,7 @@ Public Class FontchkWord
     ''' 蛍光ペンクリア確認メッセージ
     ''' </summary>
     ''' <remarks></remarks>
-    Private Const MSG_HIGHLIGHT_CLAER_CONFIRM As String = "なお、フォント一括チェック前に、文書内の蛍光ペンをクリアしますか？"
+    Private Const MSG_HIGHLIGHT_CLEAR_CONFIRM As String = "なお、フォント一括チェック前に、文書内の蛍光ペンをクリアしますか？"
 
     ''' <summary>
     ''' プログレス文書

@@ -39,12 +39,12 @@ Public Class PageCheck
     Private Const MSG_PAGECHK_ERR_CONFIRM_GOTO_TOP As String = "文書の先頭に戻りページ設定チェックを続行しますか？"
     Private Const MSG_PAGECHK_PAPERSIZE As String = "用紙サイズ 　"
     Private Const MSG_PAGECHK_DIRECTION As String = "印刷の向き 　"
-    Private Const MSG_PAGECHK_MRGIN_T As String = "上マージン 　"
-    Private Const MSG_PAGECHK_MRGIN_B As String = "下マージン 　"
-    Private Const MSG_PAGECHK_MRGIN_R As String = "右マージン 　"
-    Private Const MSG_PAGECHK_MRGIN_L As String = "左マージン 　"
-    Private Const MSG_PAGECHK_MRGIN_H As String = "ﾍｯﾀﾞﾏｰｼﾞﾝ 　"
-    Private Const MSG_PAGECHK_MRGIN_F As String = "ﾌｯﾀﾏｰｼﾞﾝ 　"
+    Private Const MSG_PAGECHK_MARGIN_T As String = "上マージン 　"
+    Private Const MSG_PAGECHK_MARGIN_B As String = "下マージン 　"
+    Private Const MSG_PAGECHK_MARGIN_R As String = "右マージン 　"
+    Private Const MSG_PAGECHK_MARGIN_L As String = "左マージン 　"
+    Private Const MSG_PAGECHK_MARGIN_H As String = "ﾍｯﾀﾞﾏｰｼﾞﾝ 　"
+    Private Const MSG_PAGECHK_MARGIN_F As String = "ﾌｯﾀﾏｰｼﾞﾝ 　"
     Private Const MSG_PAGECHK_DIRECTION_HORIZONTAL As String = "横"
     Private Const MSG_PAGECHK_DIRECTION_VERTICAL As String = "縦"
     Private Const MSG_PAGECHK_UNIT As String = " mm"
@@ -233,12 +233,12 @@ Public Class PageCheck
             strMsg = "[セクション：" & oDocu.Index & " ]は" & MSG_PAGECHK_ERR_EXISTS & vbCrLf & vbCrLf
             strMsg = strMsg & MSG_PAGECHK_PAPERSIZE & vbTab & "：" & strPaperSize & vbCrLf
             strMsg = strMsg & MSG_PAGECHK_DIRECTION & vbTab & "：" & strDirection & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_T & vbTab & "：" & CStr(m_Margin._Top) & MSG_PAGECHK_UNIT & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_B & vbTab & "：" & CStr(m_Margin._Bottom) & MSG_PAGECHK_UNIT & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_L & vbTab & "：" & CStr(m_Margin._Left) & MSG_PAGECHK_UNIT & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_R & vbTab & "：" & CStr(m_Margin._Right) & MSG_PAGECHK_UNIT & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_H & vbTab & "：" & CStr(m_Margin._Header) & MSG_PAGECHK_UNIT & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_F & vbTab & "：" & CStr(m_Margin._Footer) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_T & vbTab & "：" & CStr(m_Margin._Top) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_B & vbTab & "：" & CStr(m_Margin._Bottom) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_L & vbTab & "：" & CStr(m_Margin._Left) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_R & vbTab & "：" & CStr(m_Margin._Right) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_H & vbTab & "：" & CStr(m_Margin._Header) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_F & vbTab & "：" & CStr(m_Margin._Footer) & MSG_PAGECHK_UNIT & vbCrLf
             strMsg &= vbCrLf & MSG_PAGECHK_ERR_CONFIRM_GOTO_NEXT
 
             m_yesno = MsgBox(strMsg, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, MSG_TITLE)
