@@ -1189,7 +1189,7 @@ Public Class FontCheck
             End If
 
             ' 7.「名前を付けてコピーしたファイル」の保存先フォルダ：選択されたフォルダを保存する
-            dispname = m_oUtility.ShowFileDialog(filename, System.IO.Path.GetDirectoryName(fullpathname), DLG_EXTENSION_FILTER, DLG_TITLE_NAME, 1)    ' 20100528 MOD
+            dispname = m_oUtility.ShowFileDialog(filename, System.IO.Path.GetDirectoryName(fullpathname), DLG_EXTENSION_FILTER, DLG_TITLE_NAME, welsaVan.Utility.DIALOG_SAVEAS)    ' 20100528 MOD
             ' 2010/05/28 ADD
             If "" <> dispname Then
                 m_oDoc.SaveAs(dispname)

@@ -122,7 +122,7 @@ Public Class PagechkWord
 
                         ' A value of 1 is wdOrientLandscape (横). Any other value, including
                         ' portrait 0, shows 縦.
-                        If .Orientation = 1 Then
+                        If .Orientation = Word.WdOrientation.wdOrientLandscape Then
                             PageForm.DataGridView6.Rows(iRetRow).Cells(2).Value = "横"
                         Else
                             PageForm.DataGridView6.Rows(iRetRow).Cells(2).Value = "縦"

@@ -30,8 +30,8 @@ Public Class RevisionCheck
 
     Public Function RevisionCheckControl()
         Dim vStyle As Long = 0
-        ' 7 is MsgBoxResult.No, so the dialog opens only when Yes is chosen.
-        Dim vBtn As Integer = 7
+        ' It starts as MsgBoxResult.No, so the dialog opens only when Yes is chosen.
+        Dim vBtn As Integer = MsgBoxResult.No
         Dim oObj As Object = Nothing
 
         Try
