@@ -203,7 +203,7 @@ Public Class PageCheck
     ''' Shows the violating section with its values. Returns True to go on to the next section
     ''' and False to stop.
     ''' </summary>
-    Private Function ErrDisplay(ByVal oDocu As Object) As Boolean
+    Private Function ErrDisplay(ByVal oSection As Object) As Boolean
         Dim bRet As Boolean = False
         Dim strDirection As String = String.Empty
         Dim strPaperSize As String = String.Empty
@@ -211,12 +211,12 @@ Public Class PageCheck
         Try
             Dim idx As Integer
 
-            With oDocu.PageSetup
+            With oSection.PageSetup
                 ' If the paper size code is not in the name list, the message shows an empty
                 ' paper size.
                 With m_oUtility._PaperSize
                     For idx = 0 To .Count - 1
-                        If oDocu.PageSetup.PaperSize = .Get(idx) Then
+                        If oSection.PageSetup.PaperSize = .Get(idx) Then
                             strPaperSize = .GetKey(idx)
                             Exit For
                         End If
@@ -230,7 +230,7 @@ Public Class PageCheck
                 End If
             End With
 
-            strMsg = "[セクション：" & oDocu.Index & " ]は" & MSG_PAGECHK_ERR_EXISTS & vbCrLf & vbCrLf
+            strMsg = "[セクション：" & oSection.Index & " ]は" & MSG_PAGECHK_ERR_EXISTS & vbCrLf & vbCrLf
             strMsg = strMsg & MSG_PAGECHK_PAPERSIZE & vbTab & "：" & strPaperSize & vbCrLf
             strMsg = strMsg & MSG_PAGECHK_DIRECTION & vbTab & "：" & strDirection & vbCrLf
             strMsg = strMsg & MSG_PAGECHK_MARGIN_T & vbTab & "：" & CStr(m_Margin._Top) & MSG_PAGECHK_UNIT & vbCrLf

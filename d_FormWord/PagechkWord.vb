@@ -1,5 +1,5 @@
 Imports Word = Microsoft.Office.Interop.Word
-Imports DTO = welsaVan
+Imports welsaVan
 
 ''' <summary>
 ''' Lists the page setup of every section in the active document, one grid row per section, and
@@ -8,9 +8,9 @@ Imports DTO = welsaVan
 Public Class PagechkWord
     Implements IDisposable
 
-    Private WithEvents PageForm As New DTO.PagechkForm
+    Private WithEvents PageForm As New PagechkForm
     Private WithEvents m_oDoc As Word.Document = Nothing
-    Private m_oUtility As DTO.Utility = DTO.Utility.GetInstance()
+    Private m_oUtility As Utility = Utility.GetInstance()
 
     Private Const MSG_ERR_FILE_NOTHING As String = "開かれている文書はありません。" & ControlChars.CrLf & "終了します。"
     Private Const MSG_TITLE As String = "Word ページ設定一覧"

@@ -1,5 +1,5 @@
 Imports Word = Microsoft.Office.Interop.Word
-Imports DTO = welsaVan
+Imports welsaVan
 
 ''' <summary>
 ''' Counts tracked changes across every story of the active document and offers Word's
@@ -8,7 +8,7 @@ Imports DTO = welsaVan
 Public Class RevisionCheck
     Implements IDisposable
 
-    Private m_oUtility As DTO.Utility = DTO.Utility.GetInstance()
+    Private m_oUtility As Utility = Utility.GetInstance()
     Private WithEvents m_oDoc As Word.Document = Nothing
 
     Private Const MSG_CHANGE_HISTORY_NOT_EXISTS As String = "変更履歴はありませんでした。"
@@ -29,7 +29,7 @@ Public Class RevisionCheck
     End Sub
 
     Public Function RevisionCheckControl()
-        Dim vStyle As Long = 0
+        Dim lCntChange As Long = 0
         ' It starts as MsgBoxResult.No, so the dialog opens only when Yes is chosen.
         Dim vBtn As Integer = MsgBoxResult.No
         Dim oObj As Object = Nothing
@@ -41,10 +41,10 @@ Public Class RevisionCheck
             End If
 
             m_oDoc = Globals.ThisAddIn.Application.ActiveDocument
-            vStyle = Check()
+            lCntChange = Check()
 
             ' With no revisions the user is told, and nothing else happens.
-            If vStyle > 0 Then
+            If lCntChange > 0 Then
                 vBtn = MsgBox(MSG_CHANGE_HISTORY_EXISTS & ControlChars.CrLf & MSG_CHANGE_HISTORY_CONFIRM _
                     , MsgBoxStyle.YesNo Or MsgBoxStyle.Exclamation, MSG_TITLE)
             Else
