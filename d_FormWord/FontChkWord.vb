@@ -91,9 +91,9 @@ Public Class FontchkWord
         End If
 
         'チェック対象
-        m_oDoc = CType(Globals.ThisAddIn.Application, Word._Application).ActiveDocument
+        m_oDoc = Globals.ThisAddIn.Application.ActiveDocument
         ' FontCheckC works on the same active document as this class.
-        FontCheckC.m_oDoc = CType(Globals.ThisAddIn.Application, Word._Application).ActiveDocument
+        FontCheckC.m_oDoc = Globals.ThisAddIn.Application.ActiveDocument
 
         'フォーム記入準備
         'ヘッダフィールド定義
@@ -222,20 +222,20 @@ FONT_CHK_W:
         Dim pob As Object
         Dim htmFont As New Dictionary(Of String, String)
         Dim val As Object
-        Dim stry As Word.Shape
+        Dim oShape As Word.Shape
 
         Dim ALLCharCount As Long
-        Dim pbvaluevbd As Long
+        Dim pbvalue As Long
 
         Dim ALLStoryCount As Long
-        Dim pbstoryvaluevbd As Long
+        Dim pbstoryvalue As Long
 
-        Dim ALLshapCount As Long
+        Dim ALLShapeCount As Long
 
         Dim err_cd As Integer
         Dim hindex As Integer
         Try
-            pbvaluevbd = 0
+            pbvalue = 0
             ALLCharCount = m_oDoc.Characters.Count
             ALLStoryCount = m_oDoc.StoryRanges.Count
 
@@ -255,11 +255,11 @@ FONT_CHK_W:
                         htmFont.Add(val, "")
                     End If
                 End If
-                pbvaluevbd += 1
-                FontCheckC.SubProgress(PB_STORY, ALLCharCount, pbvaluevbd)
+                pbvalue += 1
+                FontCheckC.SubProgress(PB_STORY, ALLCharCount, pbvalue)
             Next
             '本文　範囲からフォントチェック
-            pbvaluevbd = 1
+            pbvalue = 1
             For Each pob In m_oDoc.StoryRanges
                 err_cd = FontNameAtStory(pob, htmFont)
                 ' The StoryRanges collection returns only the first story of each type. Linked
@@ -269,20 +269,20 @@ FONT_CHK_W:
                     pob = pob.NextStoryRange
                     err_cd = FontNameAtStory(pob, htmFont)
                 End While
-                pbvaluevbd += 1
-                FontCheckC.SubProgress(PB_DOCUMENT, ALLStoryCount, pbvaluevbd)
+                pbvalue += 1
+                FontCheckC.SubProgress(PB_DOCUMENT, ALLStoryCount, pbvalue)
             Next
 
             'ヘッダーテキストボックス内が設定されている場合  
             'ボックスの数だけまわす
-            ALLshapCount = m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes.Count
+            ALLShapeCount = m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes.Count
             ' Text boxes are read through the Shapes collection of section 1's primary header.
-            pbstoryvaluevbd = 0
+            pbstoryvalue = 0
 
-            For Each stry In m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes
+            For Each oShape In m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes
                 '文字があるかチェック
-                If stry.TextFrame.HasText Then
-                    For Each pob In stry.TextFrame.TextRange.Characters
+                If oShape.TextFrame.HasText Then
+                    For Each pob In oShape.TextFrame.TextRange.Characters
                         '定数の場合
                         If FontCheckC.IsTarget(pob.Text) Then
                             val = pob.Font.Name
@@ -294,8 +294,8 @@ FONT_CHK_W:
                         End If
                     Next
                 End If
-                pbstoryvaluevbd += 1
-                FontCheckC.SubProgress(PB_STORY, ALLshapCount, pbstoryvaluevbd, "ヘッダー・フッター内テキストボックス")
+                pbstoryvalue += 1
+                FontCheckC.SubProgress(PB_STORY, ALLShapeCount, pbstoryvalue, "ヘッダー・フッター内テキストボックス")
             Next
             '一件もない場合
             If htmFont.Count = 0 Then
@@ -401,10 +401,10 @@ FONT_CHK_W:
 
         'ソート
         FontForm.DataGridView1.Sort(FontForm.DataGridView1.Columns(1), System.ComponentModel.ListSortDirection.Ascending)
-        Dim chkColIndex As Object
+        Dim oColumn As Object
         ' The grid is sorted once by font name and then locked, so the row order stays as sorted.
-        For Each chkColIndex In FontForm.DataGridView1.Columns
-            chkColIndex.SortMode = DataGridViewColumnSortMode.NotSortable
+        For Each oColumn In FontForm.DataGridView1.Columns
+            oColumn.SortMode = DataGridViewColumnSortMode.NotSortable
         Next
 
         ' This clears the default selection so the first row does not appear selected when the
@@ -631,17 +631,17 @@ FONT_CHK_W:
     ''' </summary>  
     Private Function FontCheckAtHeaderTBox() As Integer
         Dim iret As Integer = ERR_NORMAL
-        Dim stry As Word.Shape
+        Dim oShape As Word.Shape
         Dim pob As Object
         Dim DValue As Object
         Dim i As Integer
         Try
 
             '任意に選択 ヘッダー1 決め付け
-            For Each stry In m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes
+            For Each oShape In m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes
                 '文字があるかチェック
-                If stry.TextFrame.HasText Then
-                    For Each pob In stry.TextFrame.TextRange.Characters
+                If oShape.TextFrame.HasText Then
+                    For Each pob In oShape.TextFrame.TextRange.Characters
                         '定数かをあらゆるリストから
                         If FontCheckC.IsTarget(pob.Text) Then
                             ' Header text boxes use the same placeholder mapping but no

@@ -200,9 +200,9 @@ Public Class Ribbon
                         Exit Sub
                     End If
                     Me._Execute = Ribbon.EXE_NUM_FONT_CHECK2
-                    Dim oFontChkDel As New FontchkWord
+                    Dim oFontChkWord As New FontchkWord
 
-                    oFontChkDel.FontchkWordControl()
+                    oFontChkWord.FontchkWordControl()
 
                 Case "HighlightClear"
                     If Me.m_oUtility.isTrialLimit = False Then
