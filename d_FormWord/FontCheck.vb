@@ -1093,7 +1093,7 @@ Public Class FontCheck
     '履歴：2010/04/14 新規作成
     '-----------------------------------------------------------------------------
     Public Function SaveDocument(ByVal flag As Integer) As Boolean
-        Dim lngSaved As Integer
+        Dim lngCode As Integer
         Dim flgSuccess As Boolean = False
 
         'フォントチェック対象のファイルを保存する。
@@ -1152,8 +1152,8 @@ Public Class FontCheck
                 pattern = ""
                 ' Control characters 0 to 31 are removed from the form name before it becomes part
                 ' of a file name. This changes m_FormName itself for the rest of the run.
-                For lngSaved = 0 To 31
-                    m_FormName = Replace(m_FormName, Chr(lngSaved), "")
+                For lngCode = 0 To 31
+                    m_FormName = Replace(m_FormName, Chr(lngCode), "")
                 Next
                 m_FormName = "_" & m_FormName
             Else
@@ -1220,7 +1220,7 @@ Public Class FontCheck
         Dim _nResult As Integer = ERR_NORMAL ' エラー種別
         Dim _oFont As Microsoft.Office.Interop.Word.Font                               ' 作業用フォント
         Dim _sCharacterName As String                   ' 作業用文字
-        Dim namcode As Integer                          ' 作業用フォント比較 ascii
+        Dim nameasciicode As Integer                    ' 作業用フォント比較 ascii
         Dim namefarcode As Integer                      ' 作業用フォント比較
 
         _oFont = character.Font
@@ -1250,13 +1250,13 @@ Public Class FontCheck
                         End If
                     ElseIf ("" <> _oFont.NameAscii) And ("" <> _oFont.NameFarEast) Then
                         '   設定名
-                        namcode = FontCheckDBCollation(_oFont.NameAscii, _oFont)
+                        nameasciicode = FontCheckDBCollation(_oFont.NameAscii, _oFont)
                         namefarcode = FontCheckDBCollation(_oFont.NameFarEast, _oFont)
-                        If ERR_FONT = namcode And ERR_FONT <> namefarcode Then
+                        If ERR_FONT = nameasciicode And ERR_FONT <> namefarcode Then
                             _nResult = ERR_FIELD_FONT_ASCII
-                        ElseIf ERR_FONT <> namcode And ERR_FONT = namefarcode Then
+                        ElseIf ERR_FONT <> nameasciicode And ERR_FONT = namefarcode Then
                             _nResult = ERR_FIELD_FONT_FAREAST
-                        ElseIf ERR_FONT = namcode And ERR_FONT = namefarcode Then
+                        ElseIf ERR_FONT = nameasciicode And ERR_FONT = namefarcode Then
                             _nResult = ERR_FIELD_FONT_BOTH
                         Else
                             _nResult = ERR_NORMAL
@@ -1298,7 +1298,7 @@ Public Class FontCheck
         Dim cg As Byte
         Dim cr As Byte
         Dim iCheck As Integer
-        Dim iCheck2 As Integer
+        Dim iNameMatched As Integer
         Try
 
 
@@ -1328,13 +1328,13 @@ Public Class FontCheck
                 End If
             Next
 
-            iCheck2 = 0 'レコード中にフォントデータあり？なし
+            iNameMatched = 0 'レコード中にフォントデータあり？なし
             For iCheck = 0 To m_FontdataSet.Tables(0).Rows.Count - 1
 
                 ' A row whose name matches and whose size also passes means only the colour was
                 ' wrong, so that case is reported before any size failure.
                 If True = NameMatching(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontName"), Font_Name) Then
-                    iCheck2 = 1     '　あった場合、サイズを比較した結果一致すれば色のエラー
+                    iNameMatched = 1     '　あった場合、サイズを比較した結果一致すれば色のエラー
 
                     If True = SizeMatching(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontSize"), CDec(Font.Size)) Then
                         _nResult = ERR_FONT_COLOR
@@ -1347,7 +1347,7 @@ Public Class FontCheck
             ' If at least one row matched by name, the size was what failed; if no row matched,
             ' the font itself is not allowed. An empty registered name matches every font, so with
             ' such a row ERR_FONT cannot occur.
-            If iCheck2 = 0 Then         ' 名称が一致しないので ERR_FONT
+            If iNameMatched = 0 Then         ' 名称が一致しないので ERR_FONT
                 _nResult = ERR_FONT
             Else
                 _nResult = ERR_FONT_SIZE
