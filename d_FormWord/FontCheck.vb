@@ -466,7 +466,7 @@ Public Class FontCheck
     '補足説明：
     '履歴：2010/04/15 新規作成
     '-----------------------------------------------------------------------------
-    Private Function FontCheckTransactionAtStory(ByVal storyRanges As Microsoft.Office.Interop.Word.Range, _
+    Private Function FontCheckTransactionAtStory(ByVal storyRange As Microsoft.Office.Interop.Word.Range, _
                                                  ByVal bStart As Boolean, _
                                                  ByVal bEnd As Boolean, _
                                                  ByVal startSelRang As Microsoft.Office.Interop.Word.Range) _
@@ -480,7 +480,7 @@ Public Class FontCheck
 
         Try
             '       段落ループ
-            For Each oParagraph In storyRanges.Paragraphs
+            For Each oParagraph In storyRange.Paragraphs
                 oFont = oParagraph.Range.Font
                 sText = oParagraph.Range.Text                       ' 段落内文字列
 
@@ -812,7 +812,7 @@ Public Class FontCheck
     '補足説明：
     '履歴：2010/04/15 新規作成
     '-----------------------------------------------------------------------------
-    Private Function FontCheckBatchAtStory(ByVal storyRanges As Microsoft.Office.Interop.Word.Range) As Integer
+    Private Function FontCheckBatchAtStory(ByVal storyRange As Microsoft.Office.Interop.Word.Range) As Integer
 
         Dim oCharacter As Microsoft.Office.Interop.Word.Range    '段落内文字カウンタ
         Dim nResult As Integer = ERR_NORMAL           'チェック結果
@@ -820,15 +820,15 @@ Public Class FontCheck
         Dim oParagraph As Microsoft.Office.Interop.Word.Paragraph     '段落情報
         Dim sText As String = String.Empty          ' 段落内文字列
         Dim bcnt As Long = 1                          ' バーカウンタ
-        Dim bmax As Long = storyRanges.Paragraphs.Count ' バーカウンタMAX
+        Dim bmax As Long = storyRange.Paragraphs.Count ' バーカウンタMAX
         Dim sbarcntchar As Long = 0                   ' サブバーカウンタ
-        Dim sbarmaxchar As Long = storyRanges.Paragraphs.Count ' サブバーカウンタMAX
+        Dim sbarmaxchar As Long = storyRange.Paragraphs.Count ' サブバーカウンタMAX
 
         Try
-            m_oUtility.ChangeView(CInt(storyRanges.StoryType), m_oDoc)
-            SubProgress(PB_STORY, CInt(bmax), CInt(bcnt), GetStoryName(CInt(storyRanges.StoryType))) ' 20100726 ADD
+            m_oUtility.ChangeView(CInt(storyRange.StoryType), m_oDoc)
+            SubProgress(PB_STORY, CInt(bmax), CInt(bcnt), GetStoryName(CInt(storyRange.StoryType))) ' 20100726 ADD
             '       段落ループ
-            For Each oParagraph In storyRanges.Paragraphs
+            For Each oParagraph In storyRange.Paragraphs
 
                 nResult = ERR_NORMAL
 
@@ -869,9 +869,9 @@ Public Class FontCheck
                     SubProgress(PB_PARAGRAPH, CInt(sbarmaxchar), CInt(sbarcntchar))
                 End If
                 bcnt = bcnt + 1
-                SubProgress(PB_STORY, CInt(bmax), CInt(bcnt), GetStoryName(CInt(storyRanges.StoryType))) ' 20100726 ADD
+                SubProgress(PB_STORY, CInt(bmax), CInt(bcnt), GetStoryName(CInt(storyRange.StoryType))) ' 20100726 ADD
             Next
-            SubProgress(PB_STORY, CInt(bmax), CInt(bmax), GetStoryName(CInt(storyRanges.StoryType))) ' 20100726 ADD
+            SubProgress(PB_STORY, CInt(bmax), CInt(bmax), GetStoryName(CInt(storyRange.StoryType))) ' 20100726 ADD
         Catch eCom As Exception
             Throw eCom
         Finally

@@ -324,8 +324,8 @@ FONT_CHK_W:
     ''' <summary>
     ''' フォント一覧設定 
     ''' </summary>
-    ''' <param name="storyRanges">文書範囲</param>
-    Private Function FontNameAtStory(ByVal storyRanges As Word.Range, ByRef DIC As Dictionary(Of String, String)) As Integer
+    ''' <param name="storyRange">文書範囲</param>
+    Private Function FontNameAtStory(ByVal storyRange As Word.Range, ByRef DIC As Dictionary(Of String, String)) As Integer
 
         Dim iret As Integer = ERR_NORMAL
 
@@ -339,13 +339,13 @@ FONT_CHK_W:
         Dim paragraph As Word.Paragraph
         Try
             pbstoryvalue = 0
-            ParaCount = storyRanges.Paragraphs.Count    'パラグラフ数 プログレス表示用
-            For Each paragraph In storyRanges.Paragraphs
+            ParaCount = storyRange.Paragraphs.Count    'パラグラフ数 プログレス表示用
+            For Each paragraph In storyRange.Paragraphs
                 iret = ERR_NORMAL
                 pbvaluemax = 0
 
                 '定数
-                If Not (FontCheckC.GetStoryName(storyRanges.StoryType) = "本文") Then
+                If Not (FontCheckC.GetStoryName(storyRange.StoryType) = "本文") Then
                     pbvaluemax = paragraph.Range.Characters.Count
                     For i = 1 To pbvaluemax
                         '定数であり
@@ -379,7 +379,7 @@ FONT_CHK_W:
                         End If
                     Next
                     pbstoryvalue = pbstoryvalue + 1
-                    FontCheckC.SubProgress(PB_STORY, ParaCount, pbstoryvalue, FontCheckC.GetStoryName(storyRanges.StoryType))
+                    FontCheckC.SubProgress(PB_STORY, ParaCount, pbstoryvalue, FontCheckC.GetStoryName(storyRange.StoryType))
                 End If
             Next
 
@@ -455,7 +455,7 @@ FONT_CHK_W:
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub FontCheckw(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
-        Dim storyRanges As Word.Range
+        Dim storyRange As Word.Range
         Dim err_cd As Integer = ERR_NORMAL
         Dim pbvalue As Long
         Dim storycountmax As Long
@@ -472,27 +472,27 @@ FONT_CHK_W:
             FontCheckC.SubProgress(PB_DOCUMENT, storycountmax, pbvalue)
 
             '文書への処理
-            For Each storyRanges In m_oDoc.StoryRanges
+            For Each storyRange In m_oDoc.StoryRanges
                 ' Cancellation is checked before every story and every linked story, so a cancel
                 ' takes effect at the next story boundary.
                 If (FontCheckC.m_bw.CancellationPending) Then
                     e.Cancel = True
                     Exit Sub
                 End If
-                err_cd = FontCheckAtStory(storyRanges)
-                While Not (storyRanges.NextStoryRange Is Nothing)
+                err_cd = FontCheckAtStory(storyRange)
+                While Not (storyRange.NextStoryRange Is Nothing)
                     If (FontCheckC.m_bw.CancellationPending) Then
                         e.Cancel = True
                         Exit Sub
                     End If
-                    storyRanges = storyRanges.NextStoryRange
-                    err_cd = FontCheckAtStory(storyRanges)
+                    storyRange = storyRange.NextStoryRange
+                    err_cd = FontCheckAtStory(storyRange)
                 End While
                 pbvalue += 1
                 FontCheckC.SubProgress(PB_DOCUMENT, storycountmax, pbvalue)
 
             Next
-            storyRanges = Nothing
+            storyRange = Nothing
             '枠内
             FontCheckAtHeaderTBox()
 
@@ -507,8 +507,8 @@ FONT_CHK_W:
     ''' <summary>
     ''' 文書範囲からフォントのチェック
     ''' </summary>
-    ''' <param name="storyRanges">文書範囲</param>
-    Private Function FontCheckAtStory(ByVal storyRanges As Word.Range) As Integer
+    ''' <param name="storyRange">文書範囲</param>
+    Private Function FontCheckAtStory(ByVal storyRange As Word.Range) As Integer
 
         Dim iret As Integer = ERR_NORMAL
         Dim paragraph As Word.Paragraph
@@ -527,11 +527,11 @@ FONT_CHK_W:
 
         Try
             pbvalue = 1
-            pbvaluemax = storyRanges.Paragraphs.Count
+            pbvaluemax = storyRange.Paragraphs.Count
             pbstoryvalue = 0
-            pbstoryvaluemax = storyRanges.Paragraphs.Count
-            FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvalue, FontCheckC.GetStoryName(storyRanges.StoryType))
-            For Each paragraph In storyRanges.Paragraphs
+            pbstoryvaluemax = storyRange.Paragraphs.Count
+            FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvalue, FontCheckC.GetStoryName(storyRange.StoryType))
+            For Each paragraph In storyRange.Paragraphs
 
                 iret = ERR_NORMAL
                 pbstoryvalue = 0
@@ -544,7 +544,7 @@ FONT_CHK_W:
                 End If
 
                 strypropacount = 0
-                If Not (FontCheckC.GetStoryName(storyRanges.StoryType) = "本文") Then
+                If Not (FontCheckC.GetStoryName(storyRange.StoryType) = "本文") Then
                     strypropacount = paragraph.Range.Characters.Count
                     For i = 1 To strypropacount
                         ' Field characters are excluded when highlighting, even though the listing
@@ -615,9 +615,9 @@ FONT_CHK_W:
                     Next
                 End If
                 pbvalue = pbvalue + 1
-                FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvalue, FontCheckC.GetStoryName(storyRanges.StoryType))
+                FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvalue, FontCheckC.GetStoryName(storyRange.StoryType))
             Next
-            FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvaluemax, FontCheckC.GetStoryName(storyRanges.StoryType))
+            FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvaluemax, FontCheckC.GetStoryName(storyRange.StoryType))
         Catch ex As Exception
             Throw ex
         Finally
