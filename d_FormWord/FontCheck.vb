@@ -284,7 +284,6 @@ Public Class FontCheck
         Catch ex As Exception
             Throw ex
         Finally
-            FontCheckUnique = FontCheckUnique
         End Try
     End Function
 
@@ -908,7 +907,6 @@ Public Class FontCheck
             If Not progressDialog1 Is Nothing Then
                 progressDialog1.Dispose()
             End If
-            FontCheckAll = FontCheckAll
         End Try
     End Function
 

@@ -184,7 +184,6 @@ FONT_CHK_W:
     ''' </summary>  
     Private Sub initGridFont()
 
-        Dim col As DataGridViewColumn = Nothing
         Dim chkCol As New DataGridViewCheckBoxColumn()
 
         Try
@@ -423,8 +422,6 @@ FONT_CHK_W:
     ''' <remarks></remarks>
     Private Sub OK_WordFontchk()
 
-        Const PB_DOCMAX As Integer = 1
-        Const PB_DOCMIN As Integer = 1
         Dim PBar As welsaVan.ProgressDialog = Nothing
 
         PBar = New welsaVan.ProgressDialog("Word フォント一覧チェック中", New System.ComponentModel.DoWorkEventHandler(AddressOf FontCheckw), m_oDoc.StoryRanges.Count)

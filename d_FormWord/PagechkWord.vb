@@ -174,9 +174,6 @@ Public Class PagechkWord
     ''' </summary>
     Private Sub initGridPage()
 
-        Dim _cel As DataGridViewColumn = Nothing
-        Dim chk As New DataGridViewCheckBoxColumn
-
         Try
             ' This must come first, because setting the count creates the columns indexed
             ' below.

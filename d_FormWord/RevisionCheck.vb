@@ -32,7 +32,6 @@ Public Class RevisionCheck
         Dim lCntChange As Long = 0
         ' It starts as MsgBoxResult.No, so the dialog opens only when Yes is chosen.
         Dim vBtn As Integer = MsgBoxResult.No
-        Dim oObj As Object = Nothing
 
         Try
             If Globals.ThisAddIn.Application.Documents.Count < 1 Then
