@@ -518,7 +518,7 @@ FONT_CHK_W:
         Dim pbvaluemax As Long
         Dim pbstoryvalue As Long
         Dim pbstoryvaluemax As Long
-        Dim strypropacount As Long
+        Dim charcount As Long
 
         Dim j As Integer
 
@@ -540,10 +540,10 @@ FONT_CHK_W:
                     Exit Function
                 End If
 
-                strypropacount = 0
+                charcount = 0
                 If Not (FontCheckC.GetStoryName(storyRange.StoryType) = "本文") Then
-                    strypropacount = paragraph.Range.Characters.Count
-                    For i = 1 To strypropacount
+                    charcount = paragraph.Range.Characters.Count
+                    For i = 1 To charcount
                         ' Field characters are excluded when highlighting, even though the listing
                         ' pass includes them.
                         If (FontCheckC.IsTarget(paragraph.Range.Characters(i).Text)) AndAlso Not (FontCheckC.IsField(paragraph.Range.Characters(i))) Then
