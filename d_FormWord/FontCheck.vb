@@ -49,10 +49,10 @@ Public Class FontCheck
     ' -エラー DO NOT USE 0 AND 10-
     Private Const ERR_ABORT As Integer = 0
     ''' <summary>
-    ''' Font errors are in the 200 range and field errors in the 400 range. ERR_NOMAL means no
+    ''' Font errors are in the 200 range and field errors in the 400 range. ERR_NORMAL means no
     ''' violation and ERR_ABORT means the user stopped.
     ''' </summary>
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
     Private Const ERR_FONT As Integer = 200
     Private Const ERR_FONT_SIZE As Integer = 210
     Private Const ERR_FONT_COLOR As Integer = 220
@@ -83,8 +83,8 @@ Public Class FontCheck
     ' 20100415 ADD END
     ' -コピーファイル共通部分 just for .doc----------------------------
     Private Const COPYFILE_MAX As Integer = 256                  ' コピーファイルの最大数
-    Private Const COPYFILE_NAMEHEDER As String = "ﾌｫﾝﾄﾁｪｯｸ" ' （フォントチェック)
-    Private Const DLG_EXTENTION_FILTER As String = _
+    Private Const COPYFILE_NAMEHEADER As String = "ﾌｫﾝﾄﾁｪｯｸ" ' （フォントチェック)
+    Private Const DLG_EXTENSION_FILTER As String = _
         "Word 文書(*.doc;*.docx)|*.doc;*.docx|すべてのファイル(*.*)|*.*"
     Private Const DLG_TITLE_NAME As String = "名前を付けて保存"
     ' -違反表示-------------------------------------------------------
@@ -129,16 +129,16 @@ Public Class FontCheck
     Private Const MSG_FONTCHK_ALL_CONFIRM As String = _
         "文書内を全てチェックするのに時間がかかることが予想されます。" & vbCrLf & _
         "処理が終了するまでしばらくお待ちください。"
-    Private Const MSG_HIGHLIGHT_CLAER_CONFIRM As String = "なお、フォント一括チェック前に、文書内の蛍光ペンをクリアしますか？"
+    Private Const MSG_HIGHLIGHT_CLEAR_CONFIRM As String = "なお、フォント一括チェック前に、文書内の蛍光ペンをクリアしますか？"
     Private Const MSG_SAVEDOCUMENT_CONFIRM As String = "対象の文書は変更されています。" & vbCrLf & "今すぐ保存して実行しますか？"
     Private Const MSG_READONLY_CONFIRM As String = _
         " は読み取り専用です。" & vbCrLf & "［名前を付けて保存］でファイルを保存してから、再度実行してください。"
 
     '   チェック結果_ユニーク関連
-    Private Const MSG_RESULET_SAVEAS_CONFIRM As String = "本機能はチェックされた文字を色文字で表示し別ファイルに保存します。" & vbCrLf & _
+    Private Const MSG_RESULT_SAVEAS_CONFIRM As String = "本機能はチェックされた文字を色文字で表示し別ファイルに保存します。" & vbCrLf & _
                                               "チェック結果を別ファイルに保存しチェックを実行しますか？" & vbCrLf
 
-    Private Const MSG_RESULET_SAVEAS_FILEMAX_CONFIRM As String = _
+    Private Const MSG_RESULT_SAVEAS_FILEMAX_CONFIRM As String = _
         "１つのファイルのチェックファイル制限数を越えました。" & vbCrLf & _
         "フォルダ内のチェックファイルを削除してください。"
 
@@ -210,7 +210,7 @@ Public Class FontCheck
     '履歴：2010/04/07 新規作成
     '-----------------------------------------------------------------------------
     Public Function FontCheckControl() As Integer
-        FontCheckControl = ERR_NOMAL
+        FontCheckControl = ERR_NORMAL
         Try
             '   起動中のWordのドキュメントの数 <- 0の時終了
             If Globals.ThisAddIn.Application.Documents.Count < 1 Then
@@ -243,7 +243,7 @@ Public Class FontCheck
             ' check with highlighting.
             If UNI_CHECK = m_Check Then ' 1:ユニーク
                 '   フォントチェック処理
-                FontCheckControl = FontCheckUniqe()
+                FontCheckControl = FontCheckUnique()
             Else
                 ' 一括チェック制御
                 FontCheckControl = FontCheckAll()
@@ -268,23 +268,22 @@ Public Class FontCheck
     '-----------------------------------------------------------------------------
 
 
-    Private Function FontCheckUniqe() As Integer    ' 20100528 ADD
-        FontCheckUniqe = ERR_NOMAL
+    Private Function FontCheckUnique() As Integer    ' 20100528 ADD
+        FontCheckUnique = ERR_NORMAL
 
         Try
             ' Each pass returns the next violation after the current selection, and the loop keeps
             ' going while FontErrDisplay returns True. That happens only when the user chooses to
-            ' continue after a violation; ERR_NOMAL and ERR_ABORT both end the loop.
+            ' continue after a violation; ERR_NORMAL and ERR_ABORT both end the loop.
             Do
-                FontCheckUniqe = FontCheckTransaction()
-                If False = FontErrDisplay(FontCheckUniqe) Then
+                FontCheckUnique = FontCheckTransaction()
+                If False = FontErrDisplay(FontCheckUnique) Then
                     Exit Do
                 End If
             Loop
         Catch ex As Exception
             Throw ex
         Finally
-            FontCheckUniqe = FontCheckUniqe
         End Try
     End Function
 
@@ -307,7 +306,7 @@ Public Class FontCheck
         Dim bStoryStart As Boolean = False          'ストーリーの開始終了
         Dim bStoryEnd As Boolean = False            '範囲選択時の末尾
         Dim bStartFirst As Boolean = False          ' 20100528 ADD
-        Dim nResult As Integer = ERR_NOMAL          'チェック結果
+        Dim nResult As Integer = ERR_NORMAL          'チェック結果
         Dim nMessage As Integer                     'メッセージ返り値
         Try
             'アクティブウィンドウの選択範囲を取得
@@ -318,7 +317,7 @@ Public Class FontCheck
 
             'ストーリー単位のループ
             For Each oStoryRang In m_oDoc.StoryRanges
-                nResult = ERR_NOMAL
+                nResult = ERR_NORMAL
                 ' Stories before the one that contains the selection are skipped. In the
                 ' containing story, the start is moved to the selection end so that characters
                 ' already reviewed are not reported again.
@@ -329,7 +328,7 @@ Public Class FontCheck
                     bStartFirst = True
                     nResult = FontCheckTransactionAtStory(oStoryRang, bStartFirst, bStoryEnd, oSelRang)
                     ' The story name is stored before any early exit, so the message that
-                    ' FontCheckUniqe shows afterwards names the story where the violation was
+                    ' FontCheckUnique shows afterwards names the story where the violation was
                     ' found.
                     m_storyName = GetStoryName(CInt(oStoryRang.StoryType)) ' 20101012 ADD
                 ElseIf True = bStoryStart Then
@@ -339,7 +338,7 @@ Public Class FontCheck
                     m_storyName = GetStoryName(CInt(oStoryRang.StoryType)) ' 20101012 ADD
                 End If
                 '   ストーリーのフォントに不適切な外字以外の文字が含まれていた場合抜け
-                If ERR_NOMAL <> nResult Then
+                If ERR_NORMAL <> nResult Then
                     Exit Function
                 End If
 
@@ -359,7 +358,7 @@ Public Class FontCheck
                         nResult = FontCheckTransactionAtStory(oStoryRang, bStartFirst, bStoryEnd, oSelRang)
                         m_storyName = GetStoryName(CInt(oStoryRang.StoryType))
                     End If
-                    If ERR_NOMAL <> nResult Then
+                    If ERR_NORMAL <> nResult Then
                         Exit Function
                     End If
                 Loop
@@ -372,7 +371,7 @@ Public Class FontCheck
                     For Each character In shape.TextFrame.TextRange.Characters
                         nResult = FontCheckTransactionAtCharacter(character)
                         '   置換が１つでもあった場合抜ける
-                        If ERR_NOMAL <> nResult Then
+                        If ERR_NORMAL <> nResult Then
                             shape.TextFrame.TextRange.Select()
                             character.GoTo() : character.Select()
                             '   エラー種類別処理
@@ -395,7 +394,7 @@ Public Class FontCheck
             Else
                 'ストーリー単位のループ
                 For Each oStoryRang In m_oDoc.StoryRanges
-                    nResult = ERR_NOMAL                 'チェック結果
+                    nResult = ERR_NORMAL                 'チェック結果
                     bStartFirst = False
                     bStoryEnd = False
 
@@ -417,7 +416,7 @@ Public Class FontCheck
                     m_storyName = GetStoryName(CInt(oStoryRang.StoryType)) ' 20101012 ADD
 
                     '   エラー発生もしくは選択範囲の終端までたどり着いた場合
-                    If (ERR_NOMAL <> nResult) Or (True = bStoryEnd) Then
+                    If (ERR_NORMAL <> nResult) Or (True = bStoryEnd) Then
                         Exit Function
                     End If
 
@@ -436,7 +435,7 @@ Public Class FontCheck
 
                         m_storyName = GetStoryName(CInt(oStoryRang.StoryType))
 
-                        If (ERR_NOMAL <> nResult) Or (True = bStoryEnd) Then
+                        If (ERR_NORMAL <> nResult) Or (True = bStoryEnd) Then
                             Exit Function
                         End If
                     Loop
@@ -466,25 +465,25 @@ Public Class FontCheck
     '補足説明：
     '履歴：2010/04/15 新規作成
     '-----------------------------------------------------------------------------
-    Private Function FontCheckTransactionAtStory(ByVal storyRanges As Microsoft.Office.Interop.Word.Range, _
+    Private Function FontCheckTransactionAtStory(ByVal storyRange As Microsoft.Office.Interop.Word.Range, _
                                                  ByVal bStart As Boolean, _
                                                  ByVal bEnd As Boolean, _
                                                  ByVal startSelRang As Microsoft.Office.Interop.Word.Range) _
         As Integer
 
         Dim oCharacter As Microsoft.Office.Interop.Word.Range    '段落内文字カウンタ
-        Dim nResult As Integer = ERR_NOMAL                        'チェック結果
+        Dim nResult As Integer = ERR_NORMAL                        'チェック結果
         Dim oFont As Microsoft.Office.Interop.Word.Font          '箇所別フォント情報
         Dim oParagraph As Microsoft.Office.Interop.Word.Paragraph     '段落情報
         Dim sText As String                                      ' 段落内文字列
 
         Try
             '       段落ループ
-            For Each oParagraph In storyRanges.Paragraphs
+            For Each oParagraph In storyRange.Paragraphs
                 oFont = oParagraph.Range.Font
                 sText = oParagraph.Range.Text                       ' 段落内文字列
 
-                nResult = ERR_NOMAL
+                nResult = ERR_NORMAL
                 ' 20100528 ADD BEGIN
                 If (bStart Or bEnd) And (startSelRang.End >= oParagraph.Range.Start And startSelRang.End <= oParagraph.Range.End) Then
                     Dim tempRange As Microsoft.Office.Interop.Word.Range = oParagraph.Range
@@ -496,7 +495,7 @@ Public Class FontCheck
                     For Each oCharacter In (tempRange.Characters)
                         nResult = FontCheckTransactionAtCharacter(oCharacter)
                         '   違反の場合
-                        If ERR_NOMAL <> nResult Then
+                        If ERR_NORMAL <> nResult Then
                             oCharacter.GoTo() : oCharacter.Select()
                             Exit Function
                         End If
@@ -511,12 +510,12 @@ Public Class FontCheck
                     '   フォントチェック DBレコードを参照する
                     nResult = FontCheckDBCollation(oFont.Name, oFont)
                 End If
-                If ERR_NOMAL <> nResult Then
+                If ERR_NORMAL <> nResult Then
                     For Each oCharacter In (oParagraph.Range.Characters)
                         '   フォントチェック文字単位
                         nResult = FontCheckTransactionAtCharacter(oCharacter)
                         '   違反の場合
-                        If ERR_NOMAL <> nResult Then
+                        If ERR_NORMAL <> nResult Then
                             oParagraph.Range.Select()
                             oCharacter.GoTo() : oCharacter.Select()
                             Exit Function
@@ -551,7 +550,7 @@ Public Class FontCheck
             Select Case nResult
                 Case ERR_ABORT
                     bContinue = False
-                Case ERR_NOMAL
+                Case ERR_NORMAL
                     m_yesno = MsgBox(MSG_FONTCHK_FIN & vbCrLf & MSG_FONTCHK_ERR_NOT_EXISTS, MsgBoxStyle.Information, MSG_TITLE)
                     bContinue = False
                 Case ERR_FIELD_FONT, ERR_FIELD_FONT_ASCII, _
@@ -812,25 +811,25 @@ Public Class FontCheck
     '補足説明：
     '履歴：2010/04/15 新規作成
     '-----------------------------------------------------------------------------
-    Private Function FontCheckBatchAtStory(ByVal storyRanges As Microsoft.Office.Interop.Word.Range) As Integer
+    Private Function FontCheckBatchAtStory(ByVal storyRange As Microsoft.Office.Interop.Word.Range) As Integer
 
         Dim oCharacter As Microsoft.Office.Interop.Word.Range    '段落内文字カウンタ
-        Dim nResult As Integer = ERR_NOMAL           'チェック結果
+        Dim nResult As Integer = ERR_NORMAL           'チェック結果
         Dim oFont As Microsoft.Office.Interop.Word.Font          '箇所別フォント情報
         Dim oParagraph As Microsoft.Office.Interop.Word.Paragraph     '段落情報
         Dim sText As String = String.Empty          ' 段落内文字列
         Dim bcnt As Long = 1                          ' バーカウンタ
-        Dim bmax As Long = storyRanges.Paragraphs.Count ' バーカウンタMAX
+        Dim bmax As Long = storyRange.Paragraphs.Count ' バーカウンタMAX
         Dim sbarcntchar As Long = 0                   ' サブバーカウンタ
-        Dim sbarmaxchar As Long = storyRanges.Paragraphs.Count ' サブバーカウンタMAX
+        Dim sbarmaxchar As Long = storyRange.Paragraphs.Count ' サブバーカウンタMAX
 
         Try
-            m_oUtility.ChangeView(CInt(storyRanges.StoryType), m_oDoc)
-            SubProgress(PB_STORY, CInt(bmax), CInt(bcnt), GetStoryName(CInt(storyRanges.StoryType))) ' 20100726 ADD
+            m_oUtility.ChangeView(CInt(storyRange.StoryType), m_oDoc)
+            SubProgress(PB_STORY, CInt(bmax), CInt(bcnt), GetStoryName(CInt(storyRange.StoryType))) ' 20100726 ADD
             '       段落ループ
-            For Each oParagraph In storyRanges.Paragraphs
+            For Each oParagraph In storyRange.Paragraphs
 
-                nResult = ERR_NOMAL
+                nResult = ERR_NORMAL
 
                 'キャンセル処理
                 If True = m_bw.CancellationPending Then
@@ -852,12 +851,12 @@ Public Class FontCheck
                     '   フォントチェック DBレコードを参照する
                     nResult = FontCheckDBCollation(oFont.Name, oFont)
                 End If
-                If ERR_NOMAL <> nResult Then
+                If ERR_NORMAL <> nResult Then
                     For Each oCharacter In (oParagraph.Range.Characters)
                         '   フォントチェック文字単位
                         nResult = FontCheckTransactionAtCharacter(oCharacter)
                         '   違反の場合
-                        If ERR_NOMAL <> nResult Then
+                        If ERR_NORMAL <> nResult Then
                             SetHighlight(oCharacter, nResult)
                         End If
                         sbarcntchar = sbarcntchar + 1
@@ -869,9 +868,9 @@ Public Class FontCheck
                     SubProgress(PB_PARAGRAPH, CInt(sbarmaxchar), CInt(sbarcntchar))
                 End If
                 bcnt = bcnt + 1
-                SubProgress(PB_STORY, CInt(bmax), CInt(bcnt), GetStoryName(CInt(storyRanges.StoryType))) ' 20100726 ADD
+                SubProgress(PB_STORY, CInt(bmax), CInt(bcnt), GetStoryName(CInt(storyRange.StoryType))) ' 20100726 ADD
             Next
-            SubProgress(PB_STORY, CInt(bmax), CInt(bmax), GetStoryName(CInt(storyRanges.StoryType))) ' 20100726 ADD
+            SubProgress(PB_STORY, CInt(bmax), CInt(bmax), GetStoryName(CInt(storyRange.StoryType))) ' 20100726 ADD
         Catch eCom As Exception
             Throw eCom
         Finally
@@ -881,7 +880,7 @@ Public Class FontCheck
     ' 20100415 ADD END
 
     Private Function FontCheckAll() As Integer
-        FontCheckAll = ERR_NOMAL
+        FontCheckAll = ERR_NORMAL
         Dim progressDialog1 As welsaVan.ProgressDialog = Nothing
         Try
             ' After SaveAs, the open document refers to the copy's file, so the highlights added
@@ -908,7 +907,6 @@ Public Class FontCheck
             If Not progressDialog1 Is Nothing Then
                 progressDialog1.Dispose()
             End If
-            FontCheckAll = FontCheckAll
         End Try
     End Function
 
@@ -942,12 +940,12 @@ Public Class FontCheck
     '-----------------------------------------------------------------------------
     Private Function FontCheckBatch(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) As Integer
         Dim oStoryRang As Microsoft.Office.Interop.Word.Range   'ストーリー取得用
-        Dim nResult As Integer = ERR_NOMAL                      'チェック結果
+        Dim nResult As Integer = ERR_NORMAL                      'チェック結果
         Dim barcntStory As Long = 1                      ' バーカウンタ
         Dim barmaxStory As Long                          ' バーカウンタMAX
 
-        nResult = ERR_NOMAL
-        FontCheckBatch = ERR_NOMAL
+        nResult = ERR_NORMAL
+        FontCheckBatch = ERR_NORMAL
 
         Try
 
@@ -996,7 +994,7 @@ Public Class FontCheck
                     For Each character In shape.TextFrame.TextRange.Characters
                         nResult = FontCheckTransactionAtCharacter(character)
                         '   違反があった場合蛍光ペンを付加する
-                        If ERR_NOMAL <> nResult Then
+                        If ERR_NORMAL <> nResult Then
                             SetHighlight(character, nResult)
                         End If
                     Next
@@ -1093,7 +1091,7 @@ Public Class FontCheck
     '履歴：2010/04/14 新規作成
     '-----------------------------------------------------------------------------
     Public Function SaveDocument(ByVal flag As Integer) As Boolean
-        Dim lngSaved As Integer
+        Dim lngCode As Integer
         Dim flgSuccess As Boolean = False
 
         'フォントチェック対象のファイルを保存する。
@@ -1128,7 +1126,7 @@ Public Class FontCheck
                 m_oDoc.Save()
             End If
 
-            m_yesno = MsgBox(MSG_RESULET_SAVEAS_CONFIRM, _
+            m_yesno = MsgBox(MSG_RESULT_SAVEAS_CONFIRM, _
                          MsgBoxStyle.Question + MsgBoxStyle.YesNo, _
                          MSG_TITLE)
 
@@ -1152,8 +1150,8 @@ Public Class FontCheck
                 pattern = ""
                 ' Control characters 0 to 31 are removed from the form name before it becomes part
                 ' of a file name. This changes m_FormName itself for the rest of the run.
-                For lngSaved = 0 To 31
-                    m_FormName = Replace(m_FormName, Chr(lngSaved), "")
+                For lngCode = 0 To 31
+                    m_FormName = Replace(m_FormName, Chr(lngCode), "")
                 Next
                 m_FormName = "_" & m_FormName
             Else
@@ -1161,7 +1159,7 @@ Public Class FontCheck
                 m_FormName = ""
             End If
             ' 2010/05/28 MOD ファイル重複対応
-            If COPYFILE_NAMEHEDER = Left(orgFilename, Len(COPYFILE_NAMEHEDER)) And _
+            If COPYFILE_NAMEHEADER = Left(orgFilename, Len(COPYFILE_NAMEHEADER)) And _
                 0 <> InStr(orgFilename, " ～ ") Then
                 orgFilename = Mid(orgFilename, InStr(orgFilename, " ～ ") + 3)
             End If
@@ -1169,11 +1167,11 @@ Public Class FontCheck
             fullpathname = dirpath
             For iFilecount = 1 To COPYFILE_MAX
                 If 1 = iFilecount Then
-                    filename = COPYFILE_NAMEHEDER & pattern & m_FormName & " ～ " & orgFilename
+                    filename = COPYFILE_NAMEHEADER & pattern & m_FormName & " ～ " & orgFilename
                 Else
                     ' Str puts a leading space before a positive number, so the second candidate
                     ' is "<header>_<form> ( 2) ～ report.doc".
-                    filename = COPYFILE_NAMEHEDER & pattern & m_FormName & " (" & Str(iFilecount) & ") ～ " & orgFilename
+                    filename = COPYFILE_NAMEHEADER & pattern & m_FormName & " (" & Str(iFilecount) & ") ～ " & orgFilename
                 End If
                 fullpathname = dirpath & filename
                 '   アクセスを試みる http://msdn.microsoft.com/ja-jp/library/09f4kc8e.aspx
@@ -1184,12 +1182,12 @@ Public Class FontCheck
             ' 4.置き換え先のファイル名を取得する（文字列を返す）
             '      - 既存のファイル名に重複がある場合は、重複しないまでカウントアップする
             If COPYFILE_MAX < iFilecount Then
-                MsgBox(MSG_RESULET_SAVEAS_FILEMAX_CONFIRM, MsgBoxStyle.Information, MSG_TITLE)
+                MsgBox(MSG_RESULT_SAVEAS_FILEMAX_CONFIRM, MsgBoxStyle.Information, MSG_TITLE)
                 Exit Function
             End If
 
             ' 7.「名前を付けてコピーしたファイル」の保存先フォルダ：選択されたフォルダを保存する
-            dispname = m_oUtility.ShowFileDialog(filename, System.IO.Path.GetDirectoryName(fullpathname), DLG_EXTENTION_FILTER, DLG_TITLE_NAME, 1)    ' 20100528 MOD
+            dispname = m_oUtility.ShowFileDialog(filename, System.IO.Path.GetDirectoryName(fullpathname), DLG_EXTENSION_FILTER, DLG_TITLE_NAME, welsaVan.Utility.DIALOG_SAVEAS)    ' 20100528 MOD
             ' 2010/05/28 ADD
             If "" <> dispname Then
                 m_oDoc.SaveAs(dispname)
@@ -1217,10 +1215,10 @@ Public Class FontCheck
     '履歴：2010/04/15 MOD
     '-----------------------------------------------------------------------------
     Private Function FontCheckTransactionAtCharacter(ByVal character As Microsoft.Office.Interop.Word.Range) As Integer
-        Dim _nResult As Integer = ERR_NOMAL ' エラー種別
+        Dim _nResult As Integer = ERR_NORMAL ' エラー種別
         Dim _oFont As Microsoft.Office.Interop.Word.Font                               ' 作業用フォント
         Dim _sCharacterName As String                   ' 作業用文字
-        Dim namcode As Integer                          ' 作業用フォント比較 ascii
+        Dim nameasciicode As Integer                    ' 作業用フォント比較 ascii
         Dim namefarcode As Integer                      ' 作業用フォント比較
 
         _oFont = character.Font
@@ -1245,21 +1243,21 @@ Public Class FontCheck
                         _nResult = FontCheckDBCollation(_oFont.Name, _oFont)
                         ' Inside a field, every kind of failure is collapsed into ERR_FIELD_FONT,
                         ' so the size and colour detail is lost for field text.
-                        If ERR_NOMAL <> _nResult Then
+                        If ERR_NORMAL <> _nResult Then
                             _nResult = ERR_FIELD_FONT
                         End If
                     ElseIf ("" <> _oFont.NameAscii) And ("" <> _oFont.NameFarEast) Then
                         '   設定名
-                        namcode = FontCheckDBCollation(_oFont.NameAscii, _oFont)
+                        nameasciicode = FontCheckDBCollation(_oFont.NameAscii, _oFont)
                         namefarcode = FontCheckDBCollation(_oFont.NameFarEast, _oFont)
-                        If ERR_FONT = namcode And ERR_FONT <> namefarcode Then
+                        If ERR_FONT = nameasciicode And ERR_FONT <> namefarcode Then
                             _nResult = ERR_FIELD_FONT_ASCII
-                        ElseIf ERR_FONT <> namcode And ERR_FONT = namefarcode Then
+                        ElseIf ERR_FONT <> nameasciicode And ERR_FONT = namefarcode Then
                             _nResult = ERR_FIELD_FONT_FAREAST
-                        ElseIf ERR_FONT = namcode And ERR_FONT = namefarcode Then
+                        ElseIf ERR_FONT = nameasciicode And ERR_FONT = namefarcode Then
                             _nResult = ERR_FIELD_FONT_BOTH
                         Else
-                            _nResult = ERR_NOMAL
+                            _nResult = ERR_NORMAL
                         End If
                     Else
                         '   空の場合 "取得できなかった情報"
@@ -1268,7 +1266,7 @@ Public Class FontCheck
                 End If
             Else
                 '   空白を対象外とする場合  現在対象外とする
-                _nResult = ERR_NOMAL
+                _nResult = ERR_NORMAL
             End If
         Catch ex As Exception
             Throw ex
@@ -1293,12 +1291,12 @@ Public Class FontCheck
     Private Function FontCheckDBCollation(ByVal Font_Name As String, _
                                           ByVal Font As Microsoft.Office.Interop.Word.Font) _
         As Integer
-        Dim _nResult As Integer = ERR_NOMAL
+        Dim _nResult As Integer = ERR_NORMAL
         Dim cb As Byte
         Dim cg As Byte
         Dim cr As Byte
         Dim iCheck As Integer
-        Dim iCheck2 As Integer
+        Dim iNameMatched As Integer
         Try
 
 
@@ -1323,18 +1321,18 @@ Public Class FontCheck
                     And SizeMatching(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontSize"), CDec(Font.Size)) _
                     And ColorMatching(IIf(IsDBNull(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontColor")), DBNull.Value, RGB(cr, cg, cb)), CDec(Font.Color))) _
                         Then
-                    _nResult = ERR_NOMAL
+                    _nResult = ERR_NORMAL
                     Exit Function
                 End If
             Next
 
-            iCheck2 = 0 'レコード中にフォントデータあり？なし
+            iNameMatched = 0 'レコード中にフォントデータあり？なし
             For iCheck = 0 To m_FontdataSet.Tables(0).Rows.Count - 1
 
                 ' A row whose name matches and whose size also passes means only the colour was
                 ' wrong, so that case is reported before any size failure.
                 If True = NameMatching(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontName"), Font_Name) Then
-                    iCheck2 = 1     '　あった場合、サイズを比較した結果一致すれば色のエラー
+                    iNameMatched = 1     '　あった場合、サイズを比較した結果一致すれば色のエラー
 
                     If True = SizeMatching(m_FontdataSet.Tables(0).Rows(iCheck).Item("FontSize"), CDec(Font.Size)) Then
                         _nResult = ERR_FONT_COLOR
@@ -1347,7 +1345,7 @@ Public Class FontCheck
             ' If at least one row matched by name, the size was what failed; if no row matched,
             ' the font itself is not allowed. An empty registered name matches every font, so with
             ' such a row ERR_FONT cannot occur.
-            If iCheck2 = 0 Then         ' 名称が一致しないので ERR_FONT
+            If iNameMatched = 0 Then         ' 名称が一致しないので ERR_FONT
                 _nResult = ERR_FONT
             Else
                 _nResult = ERR_FONT_SIZE

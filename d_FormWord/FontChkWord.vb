@@ -38,7 +38,7 @@ Public Class FontchkWord
     ''' 正常終了
     ''' </summary>
     ''' <remarks></remarks>
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
 
     ''' <summary>
     ''' フォント再検索メッセージ
@@ -49,7 +49,7 @@ Public Class FontchkWord
     ''' 蛍光ペンクリア確認メッセージ
     ''' </summary>
     ''' <remarks></remarks>
-    Private Const MSG_HIGHLIGHT_CLAER_CONFIRM As String = "なお、フォント一括チェック前に、文書内の蛍光ペンをクリアしますか？"
+    Private Const MSG_HIGHLIGHT_CLEAR_CONFIRM As String = "なお、フォント一括チェック前に、文書内の蛍光ペンをクリアしますか？"
 
     ''' <summary>
     ''' プログレス文書
@@ -91,9 +91,9 @@ Public Class FontchkWord
         End If
 
         'チェック対象
-        m_oDoc = CType(Globals.ThisAddIn.Application, Word._Application).ActiveDocument
+        m_oDoc = Globals.ThisAddIn.Application.ActiveDocument
         ' FontCheckC works on the same active document as this class.
-        FontCheckC.m_oDoc = CType(Globals.ThisAddIn.Application, Word._Application).ActiveDocument
+        FontCheckC.m_oDoc = Globals.ThisAddIn.Application.ActiveDocument
 
         'フォーム記入準備
         'ヘッダフィールド定義
@@ -112,7 +112,7 @@ Public Class FontchkWord
                     End If
                     With Me.FontForm.DataGridView1
                         hindex = .Rows.Add()
-                        .Rows(hindex).Cells(0).Value = Ribbon.ChecBox(i)
+                        .Rows(hindex).Cells(0).Value = Ribbon.CheckBox(i)
                         .Rows(hindex).Cells(1).Value = Ribbon.Fontnametbl(i)
                         ' The selection colour is set equal to the back colour so that a selected
                         ' cell still shows its assigned colour.
@@ -172,7 +172,7 @@ FONT_CHK_W:
             If j > 99 Then
                 Exit For
             End If
-            Ribbon.ChecBox(j) = FontForm.DataGridView1.Rows(j).Cells(0).Value
+            Ribbon.CheckBox(j) = FontForm.DataGridView1.Rows(j).Cells(0).Value
             Ribbon.Fontnametbl(j) = FontForm.DataGridView1.Rows(j).Cells(1).Value
             Ribbon.Colortbl(j) = FontForm.DataGridView1.Rows(j).Cells(2).Style.BackColor
             Ribbon.ColorNotbl(j) = FontForm.DataGridView1.Rows(j).Cells(3).Value
@@ -184,7 +184,6 @@ FONT_CHK_W:
     ''' </summary>  
     Private Sub initGridFont()
 
-        Dim col As DataGridViewColumn = Nothing
         Dim chkCol As New DataGridViewCheckBoxColumn()
 
         Try
@@ -222,20 +221,20 @@ FONT_CHK_W:
         Dim pob As Object
         Dim htmFont As New Dictionary(Of String, String)
         Dim val As Object
-        Dim stry As Word.Shape
+        Dim oShape As Word.Shape
 
         Dim ALLCharCount As Long
-        Dim pbvaluevbd As Long
+        Dim pbvalue As Long
 
         Dim ALLStoryCount As Long
-        Dim pbstoryvaluevbd As Long
+        Dim pbstoryvalue As Long
 
-        Dim ALLshapCount As Long
+        Dim ALLShapeCount As Long
 
         Dim err_cd As Integer
         Dim hindex As Integer
         Try
-            pbvaluevbd = 0
+            pbvalue = 0
             ALLCharCount = m_oDoc.Characters.Count
             ALLStoryCount = m_oDoc.StoryRanges.Count
 
@@ -255,11 +254,11 @@ FONT_CHK_W:
                         htmFont.Add(val, "")
                     End If
                 End If
-                pbvaluevbd += 1
-                FontCheckC.SubProgress(PB_STORY, ALLCharCount, pbvaluevbd)
+                pbvalue += 1
+                FontCheckC.SubProgress(PB_STORY, ALLCharCount, pbvalue)
             Next
             '本文　範囲からフォントチェック
-            pbvaluevbd = 1
+            pbvalue = 1
             For Each pob In m_oDoc.StoryRanges
                 err_cd = FontNameAtStory(pob, htmFont)
                 ' The StoryRanges collection returns only the first story of each type. Linked
@@ -269,20 +268,20 @@ FONT_CHK_W:
                     pob = pob.NextStoryRange
                     err_cd = FontNameAtStory(pob, htmFont)
                 End While
-                pbvaluevbd += 1
-                FontCheckC.SubProgress(PB_DOCUMENT, ALLStoryCount, pbvaluevbd)
+                pbvalue += 1
+                FontCheckC.SubProgress(PB_DOCUMENT, ALLStoryCount, pbvalue)
             Next
 
             'ヘッダーテキストボックス内が設定されている場合  
             'ボックスの数だけまわす
-            ALLshapCount = m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes.Count
+            ALLShapeCount = m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes.Count
             ' Text boxes are read through the Shapes collection of section 1's primary header.
-            pbstoryvaluevbd = 0
+            pbstoryvalue = 0
 
-            For Each stry In m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes
+            For Each oShape In m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes
                 '文字があるかチェック
-                If stry.TextFrame.HasText Then
-                    For Each pob In stry.TextFrame.TextRange.Characters
+                If oShape.TextFrame.HasText Then
+                    For Each pob In oShape.TextFrame.TextRange.Characters
                         '定数の場合
                         If FontCheckC.IsTarget(pob.Text) Then
                             val = pob.Font.Name
@@ -294,8 +293,8 @@ FONT_CHK_W:
                         End If
                     Next
                 End If
-                pbstoryvaluevbd += 1
-                FontCheckC.SubProgress(PB_STORY, ALLshapCount, pbstoryvaluevbd, "ヘッダー・フッター内テキストボックス")
+                pbstoryvalue += 1
+                FontCheckC.SubProgress(PB_STORY, ALLShapeCount, pbstoryvalue, "ヘッダー・フッター内テキストボックス")
             Next
             '一件もない場合
             If htmFont.Count = 0 Then
@@ -324,10 +323,10 @@ FONT_CHK_W:
     ''' <summary>
     ''' フォント一覧設定 
     ''' </summary>
-    ''' <param name="storyRanges">文書範囲</param>
-    Private Function FontNameAtStory(ByVal storyRanges As Word.Range, ByRef DIC As Dictionary(Of String, String)) As Integer
+    ''' <param name="storyRange">文書範囲</param>
+    Private Function FontNameAtStory(ByVal storyRange As Word.Range, ByRef DIC As Dictionary(Of String, String)) As Integer
 
-        Dim iret As Integer = ERR_NOMAL
+        Dim iret As Integer = ERR_NORMAL
 
         Dim val As Object
         Dim i As Long
@@ -339,13 +338,13 @@ FONT_CHK_W:
         Dim paragraph As Word.Paragraph
         Try
             pbstoryvalue = 0
-            ParaCount = storyRanges.Paragraphs.Count    'パラグラフ数 プログレス表示用
-            For Each paragraph In storyRanges.Paragraphs
-                iret = ERR_NOMAL
+            ParaCount = storyRange.Paragraphs.Count    'パラグラフ数 プログレス表示用
+            For Each paragraph In storyRange.Paragraphs
+                iret = ERR_NORMAL
                 pbvaluemax = 0
 
                 '定数
-                If Not (FontCheckC.GetStoryName(storyRanges.StoryType) = "本文") Then
+                If Not (FontCheckC.GetStoryName(storyRange.StoryType) = "本文") Then
                     pbvaluemax = paragraph.Range.Characters.Count
                     For i = 1 To pbvaluemax
                         '定数であり
@@ -379,7 +378,7 @@ FONT_CHK_W:
                         End If
                     Next
                     pbstoryvalue = pbstoryvalue + 1
-                    FontCheckC.SubProgress(PB_STORY, ParaCount, pbstoryvalue, FontCheckC.GetStoryName(storyRanges.StoryType))
+                    FontCheckC.SubProgress(PB_STORY, ParaCount, pbstoryvalue, FontCheckC.GetStoryName(storyRange.StoryType))
                 End If
             Next
 
@@ -401,10 +400,10 @@ FONT_CHK_W:
 
         'ソート
         FontForm.DataGridView1.Sort(FontForm.DataGridView1.Columns(1), System.ComponentModel.ListSortDirection.Ascending)
-        Dim chkColIndex As Object
+        Dim oColumn As Object
         ' The grid is sorted once by font name and then locked, so the row order stays as sorted.
-        For Each chkColIndex In FontForm.DataGridView1.Columns
-            chkColIndex.SortMode = DataGridViewColumnSortMode.NotSortable
+        For Each oColumn In FontForm.DataGridView1.Columns
+            oColumn.SortMode = DataGridViewColumnSortMode.NotSortable
         Next
 
         ' This clears the default selection so the first row does not appear selected when the
@@ -423,8 +422,6 @@ FONT_CHK_W:
     ''' <remarks></remarks>
     Private Sub OK_WordFontchk()
 
-        Const PB_DOCMAX As Integer = 1
-        Const PB_DOCMIN As Integer = 1
         Dim PBar As welsaVan.ProgressDialog = Nothing
 
         PBar = New welsaVan.ProgressDialog("Word フォント一覧チェック中", New System.ComponentModel.DoWorkEventHandler(AddressOf FontCheckw), m_oDoc.StoryRanges.Count)
@@ -455,8 +452,8 @@ FONT_CHK_W:
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     Private Sub FontCheckw(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
-        Dim storyRanges As Word.Range
-        Dim err_cd As Integer = ERR_NOMAL
+        Dim storyRange As Word.Range
+        Dim err_cd As Integer = ERR_NORMAL
         Dim pbvalue As Long
         Dim storycountmax As Long
 
@@ -472,27 +469,27 @@ FONT_CHK_W:
             FontCheckC.SubProgress(PB_DOCUMENT, storycountmax, pbvalue)
 
             '文書への処理
-            For Each storyRanges In m_oDoc.StoryRanges
+            For Each storyRange In m_oDoc.StoryRanges
                 ' Cancellation is checked before every story and every linked story, so a cancel
                 ' takes effect at the next story boundary.
                 If (FontCheckC.m_bw.CancellationPending) Then
                     e.Cancel = True
                     Exit Sub
                 End If
-                err_cd = FontCheckAtStory(storyRanges)
-                While Not (storyRanges.NextStoryRange Is Nothing)
+                err_cd = FontCheckAtStory(storyRange)
+                While Not (storyRange.NextStoryRange Is Nothing)
                     If (FontCheckC.m_bw.CancellationPending) Then
                         e.Cancel = True
                         Exit Sub
                     End If
-                    storyRanges = storyRanges.NextStoryRange
-                    err_cd = FontCheckAtStory(storyRanges)
+                    storyRange = storyRange.NextStoryRange
+                    err_cd = FontCheckAtStory(storyRange)
                 End While
                 pbvalue += 1
                 FontCheckC.SubProgress(PB_DOCUMENT, storycountmax, pbvalue)
 
             Next
-            storyRanges = Nothing
+            storyRange = Nothing
             '枠内
             FontCheckAtHeaderTBox()
 
@@ -507,10 +504,10 @@ FONT_CHK_W:
     ''' <summary>
     ''' 文書範囲からフォントのチェック
     ''' </summary>
-    ''' <param name="storyRanges">文書範囲</param>
-    Private Function FontCheckAtStory(ByVal storyRanges As Word.Range) As Integer
+    ''' <param name="storyRange">文書範囲</param>
+    Private Function FontCheckAtStory(ByVal storyRange As Word.Range) As Integer
 
-        Dim iret As Integer = ERR_NOMAL
+        Dim iret As Integer = ERR_NORMAL
         Dim paragraph As Word.Paragraph
         Dim range As Word.Range
         Dim val As Object
@@ -521,19 +518,19 @@ FONT_CHK_W:
         Dim pbvaluemax As Long
         Dim pbstoryvalue As Long
         Dim pbstoryvaluemax As Long
-        Dim strypropacount As Long
+        Dim charcount As Long
 
         Dim j As Integer
 
         Try
             pbvalue = 1
-            pbvaluemax = storyRanges.Paragraphs.Count
+            pbvaluemax = storyRange.Paragraphs.Count
             pbstoryvalue = 0
-            pbstoryvaluemax = storyRanges.Paragraphs.Count
-            FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvalue, FontCheckC.GetStoryName(storyRanges.StoryType))
-            For Each paragraph In storyRanges.Paragraphs
+            pbstoryvaluemax = storyRange.Paragraphs.Count
+            FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvalue, FontCheckC.GetStoryName(storyRange.StoryType))
+            For Each paragraph In storyRange.Paragraphs
 
-                iret = ERR_NOMAL
+                iret = ERR_NORMAL
                 pbstoryvalue = 0
                 pbstoryvaluemax = paragraph.Range.Characters.Count
 
@@ -543,10 +540,10 @@ FONT_CHK_W:
                     Exit Function
                 End If
 
-                strypropacount = 0
-                If Not (FontCheckC.GetStoryName(storyRanges.StoryType) = "本文") Then
-                    strypropacount = paragraph.Range.Characters.Count
-                    For i = 1 To strypropacount
+                charcount = 0
+                If Not (FontCheckC.GetStoryName(storyRange.StoryType) = "本文") Then
+                    charcount = paragraph.Range.Characters.Count
+                    For i = 1 To charcount
                         ' Field characters are excluded when highlighting, even though the listing
                         ' pass includes them.
                         If (FontCheckC.IsTarget(paragraph.Range.Characters(i).Text)) AndAlso Not (FontCheckC.IsField(paragraph.Range.Characters(i))) Then
@@ -615,9 +612,9 @@ FONT_CHK_W:
                     Next
                 End If
                 pbvalue = pbvalue + 1
-                FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvalue, FontCheckC.GetStoryName(storyRanges.StoryType))
+                FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvalue, FontCheckC.GetStoryName(storyRange.StoryType))
             Next
-            FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvaluemax, FontCheckC.GetStoryName(storyRanges.StoryType))
+            FontCheckC.SubProgress(PB_STORY, pbvaluemax, pbvaluemax, FontCheckC.GetStoryName(storyRange.StoryType))
         Catch ex As Exception
             Throw ex
         Finally
@@ -630,18 +627,18 @@ FONT_CHK_W:
     ''' ヘッダーかフッターのテキストボックス内のチェック .ヘッダー決めうち
     ''' </summary>  
     Private Function FontCheckAtHeaderTBox() As Integer
-        Dim iret As Integer = ERR_NOMAL
-        Dim stry As Word.Shape
+        Dim iret As Integer = ERR_NORMAL
+        Dim oShape As Word.Shape
         Dim pob As Object
         Dim DValue As Object
         Dim i As Integer
         Try
 
             '任意に選択 ヘッダー1 決め付け
-            For Each stry In m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes
+            For Each oShape In m_oDoc.Sections(1).Headers(WdHeaderFooterIndex.wdHeaderFooterPrimary).Shapes
                 '文字があるかチェック
-                If stry.TextFrame.HasText Then
-                    For Each pob In stry.TextFrame.TextRange.Characters
+                If oShape.TextFrame.HasText Then
+                    For Each pob In oShape.TextFrame.TextRange.Characters
                         '定数かをあらゆるリストから
                         If FontCheckC.IsTarget(pob.Text) Then
                             ' Header text boxes use the same placeholder mapping but no

@@ -23,10 +23,10 @@ Public Class PageCheck
     '定数値
     Private Const MSG_TITLE As String = "ページ設定チェック"
     ''' <summary>
-    ''' ERR_NOMAL means the section matched an allowed page setting, and ERR_PAGE means it did
+    ''' ERR_NORMAL means the section matched an allowed page setting, and ERR_PAGE means it did
     ''' not.
     ''' </summary>
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
     Private Const ERR_PAGE As Integer = 300
 
     '共通戻り
@@ -39,12 +39,12 @@ Public Class PageCheck
     Private Const MSG_PAGECHK_ERR_CONFIRM_GOTO_TOP As String = "文書の先頭に戻りページ設定チェックを続行しますか？"
     Private Const MSG_PAGECHK_PAPERSIZE As String = "用紙サイズ 　"
     Private Const MSG_PAGECHK_DIRECTION As String = "印刷の向き 　"
-    Private Const MSG_PAGECHK_MRGIN_T As String = "上マージン 　"
-    Private Const MSG_PAGECHK_MRGIN_B As String = "下マージン 　"
-    Private Const MSG_PAGECHK_MRGIN_R As String = "右マージン 　"
-    Private Const MSG_PAGECHK_MRGIN_L As String = "左マージン 　"
-    Private Const MSG_PAGECHK_MRGIN_H As String = "ﾍｯﾀﾞﾏｰｼﾞﾝ 　"
-    Private Const MSG_PAGECHK_MRGIN_F As String = "ﾌｯﾀﾏｰｼﾞﾝ 　"
+    Private Const MSG_PAGECHK_MARGIN_T As String = "上マージン 　"
+    Private Const MSG_PAGECHK_MARGIN_B As String = "下マージン 　"
+    Private Const MSG_PAGECHK_MARGIN_R As String = "右マージン 　"
+    Private Const MSG_PAGECHK_MARGIN_L As String = "左マージン 　"
+    Private Const MSG_PAGECHK_MARGIN_H As String = "ﾍｯﾀﾞﾏｰｼﾞﾝ 　"
+    Private Const MSG_PAGECHK_MARGIN_F As String = "ﾌｯﾀﾏｰｼﾞﾝ 　"
     Private Const MSG_PAGECHK_DIRECTION_HORIZONTAL As String = "横"
     Private Const MSG_PAGECHK_DIRECTION_VERTICAL As String = "縦"
     Private Const MSG_PAGECHK_UNIT As String = " mm"
@@ -66,9 +66,9 @@ Public Class PageCheck
     End Sub
 
     Public Function Execute() As Integer
-        ' The early exits below still return ERR_NOMAL, so a caller cannot tell them apart
+        ' The early exits below still return ERR_NORMAL, so a caller cannot tell them apart
         ' from a check that found no violation.
-        Dim iRet As Integer = ERR_NOMAL
+        Dim iRet As Integer = ERR_NORMAL
         Try
             If Globals.ThisAddIn.Application.Documents.Count < 1 Then
                 MsgBox(MSG_ERR_FILE_NOTHING, MsgBoxStyle.Information, MSG_TITLE)
@@ -101,7 +101,7 @@ Public Class PageCheck
     End Function
 
     Private Function Check() As Integer
-        Dim iRet As Integer = ERR_NOMAL
+        Dim iRet As Integer = ERR_NORMAL
         Try
             Dim oSection As Word.Section
             Dim bFound As Boolean
@@ -119,7 +119,7 @@ Public Class PageCheck
                     ' iRet keeps the result of the last section checked, and that is what
                     ' Check returns.
                     iRet = CheckDBCollation(oSection.PageSetup)
-                    If ERR_NOMAL <> iRet Then
+                    If ERR_NORMAL <> iRet Then
                         bFound = True
                         oSection.Range.Select()
                         ' Answering No on any violation leaves both the section loop and the
@@ -154,7 +154,7 @@ Public Class PageCheck
         Dim iOrientation As Integer
         Dim iPaperSize As Integer = -1
         iOrientation = -1
-        Dim iRet As Integer = ERR_NOMAL
+        Dim iRet As Integer = ERR_NORMAL
         Try
             ' m_Margin is replaced for every section, and ErrDisplay prints these values.
             ' ErrDisplay must therefore run right after this call, for the same section.
@@ -186,7 +186,7 @@ Public Class PageCheck
                     And Size_Match(m_PagedataSet.Tables(0).Rows(idx).Item("RightMargin"), m_Margin._Right) _
                     And Size_Match(m_PagedataSet.Tables(0).Rows(idx).Item("HeaderMargin"), m_Margin._Header) _
                     And Size_Match(m_PagedataSet.Tables(0).Rows(idx).Item("FooterMargin"), m_Margin._Footer) Then
-                    iRet = ERR_NOMAL
+                    iRet = ERR_NORMAL
                     Return iRet
                 End If
             Next
@@ -203,7 +203,7 @@ Public Class PageCheck
     ''' Shows the violating section with its values. Returns True to go on to the next section
     ''' and False to stop.
     ''' </summary>
-    Private Function ErrDisplay(ByVal oDocu As Object) As Boolean
+    Private Function ErrDisplay(ByVal oSection As Object) As Boolean
         Dim bRet As Boolean = False
         Dim strDirection As String = String.Empty
         Dim strPaperSize As String = String.Empty
@@ -211,12 +211,12 @@ Public Class PageCheck
         Try
             Dim idx As Integer
 
-            With oDocu.PageSetup
+            With oSection.PageSetup
                 ' If the paper size code is not in the name list, the message shows an empty
                 ' paper size.
                 With m_oUtility._PaperSize
                     For idx = 0 To .Count - 1
-                        If oDocu.PageSetup.PaperSize = .Get(idx) Then
+                        If oSection.PageSetup.PaperSize = .Get(idx) Then
                             strPaperSize = .GetKey(idx)
                             Exit For
                         End If
@@ -230,15 +230,15 @@ Public Class PageCheck
                 End If
             End With
 
-            strMsg = "[セクション：" & oDocu.Index & " ]は" & MSG_PAGECHK_ERR_EXISTS & vbCrLf & vbCrLf
+            strMsg = "[セクション：" & oSection.Index & " ]は" & MSG_PAGECHK_ERR_EXISTS & vbCrLf & vbCrLf
             strMsg = strMsg & MSG_PAGECHK_PAPERSIZE & vbTab & "：" & strPaperSize & vbCrLf
             strMsg = strMsg & MSG_PAGECHK_DIRECTION & vbTab & "：" & strDirection & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_T & vbTab & "：" & CStr(m_Margin._Top) & MSG_PAGECHK_UNIT & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_B & vbTab & "：" & CStr(m_Margin._Bottom) & MSG_PAGECHK_UNIT & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_L & vbTab & "：" & CStr(m_Margin._Left) & MSG_PAGECHK_UNIT & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_R & vbTab & "：" & CStr(m_Margin._Right) & MSG_PAGECHK_UNIT & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_H & vbTab & "：" & CStr(m_Margin._Header) & MSG_PAGECHK_UNIT & vbCrLf
-            strMsg = strMsg & MSG_PAGECHK_MRGIN_F & vbTab & "：" & CStr(m_Margin._Footer) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_T & vbTab & "：" & CStr(m_Margin._Top) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_B & vbTab & "：" & CStr(m_Margin._Bottom) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_L & vbTab & "：" & CStr(m_Margin._Left) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_R & vbTab & "：" & CStr(m_Margin._Right) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_H & vbTab & "：" & CStr(m_Margin._Header) & MSG_PAGECHK_UNIT & vbCrLf
+            strMsg = strMsg & MSG_PAGECHK_MARGIN_F & vbTab & "：" & CStr(m_Margin._Footer) & MSG_PAGECHK_UNIT & vbCrLf
             strMsg &= vbCrLf & MSG_PAGECHK_ERR_CONFIRM_GOTO_NEXT
 
             m_yesno = MsgBox(strMsg, MsgBoxStyle.YesNo Or MsgBoxStyle.Question, MSG_TITLE)

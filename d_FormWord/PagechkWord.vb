@@ -1,5 +1,5 @@
 Imports Word = Microsoft.Office.Interop.Word
-Imports DTO = welsaVan
+Imports welsaVan
 
 ''' <summary>
 ''' Lists the page setup of every section in the active document, one grid row per section, and
@@ -8,9 +8,9 @@ Imports DTO = welsaVan
 Public Class PagechkWord
     Implements IDisposable
 
-    Private WithEvents PageForm As New DTO.PagechkForm
+    Private WithEvents PageForm As New PagechkForm
     Private WithEvents m_oDoc As Word.Document = Nothing
-    Private m_oUtility As DTO.Utility = DTO.Utility.GetInstance()
+    Private m_oUtility As Utility = Utility.GetInstance()
 
     Private Const MSG_ERR_FILE_NOTHING As String = "開かれている文書はありません。" & ControlChars.CrLf & "終了します。"
     Private Const MSG_TITLE As String = "Word ページ設定一覧"
@@ -122,7 +122,7 @@ Public Class PagechkWord
 
                         ' A value of 1 is wdOrientLandscape (横). Any other value, including
                         ' portrait 0, shows 縦.
-                        If .Orientation = 1 Then
+                        If .Orientation = Word.WdOrientation.wdOrientLandscape Then
                             PageForm.DataGridView6.Rows(iRetRow).Cells(2).Value = "横"
                         Else
                             PageForm.DataGridView6.Rows(iRetRow).Cells(2).Value = "縦"
@@ -173,9 +173,6 @@ Public Class PagechkWord
     ''' right, header and footer distances in mm.
     ''' </summary>
     Private Sub initGridPage()
-
-        Dim _cel As DataGridViewColumn = Nothing
-        Dim chk As New DataGridViewCheckBoxColumn
 
         Try
             ' This must come first, because setting the count creates the columns indexed

@@ -17,7 +17,7 @@ Public Class Ribbon
     ''' Each table is declared with an upper bound of 100, so it holds 101 entries (0 to 100).
     ''' The tables are shared by every Ribbon instance.
     ''' </summary>
-    Public Shared ChecBox(100) As Boolean
+    Public Shared CheckBox(100) As Boolean
     Public Shared Fontnametbl(100) As String
     Public Shared Colortbl(100) As Drawing.Color
     Public Shared ColorNotbl(100) As Integer
@@ -200,9 +200,9 @@ Public Class Ribbon
                         Exit Sub
                     End If
                     Me._Execute = Ribbon.EXE_NUM_FONT_CHECK2
-                    Dim oFontChkDel As New FontchkWord
+                    Dim oFontChkWord As New FontchkWord
 
-                    oFontChkDel.FontchkWordControl()
+                    oFontChkWord.FontchkWordControl()
 
                 Case "HighlightClear"
                     If Me.m_oUtility.isTrialLimit = False Then
