@@ -12,7 +12,7 @@ Partial Public Class FontCheck : Implements IDisposable
         Dim i As Integer, rcnt As Integer, intColor As Integer
         Dim C_R As Byte, C_G As Byte, C_B As Byte
 
-        chekFontHF = ERR_NOMAL
+        chekFontHF = ERR_NORMAL
 
         igSize = 0
         Try
@@ -41,7 +41,7 @@ Partial Public Class FontCheck : Implements IDisposable
                 If (strCheckFont = "" Or FONTNAME = strCheckFont) And _
                 SizeMatching(m_FontdataSet.Tables(0).Rows(i)("FontSize"), CDec(strFontSize)) = True And _
                  (IsDBNull(m_FontdataSet.Tables(0).Rows(i)("FontColor")) Or intColor = RGB(C_R, C_G, C_B)) Then
-                    chekFontHF = ERR_NOMAL
+                    chekFontHF = ERR_NORMAL
                     GoTo PROC_EXIT
 
                 End If

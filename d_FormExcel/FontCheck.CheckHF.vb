@@ -133,7 +133,7 @@ Partial Public Class FontCheck
                     chekerr = chekFontHF(strHF, BaseName, BaseSize, BaseClor)
 
                     '正常
-                    If chekerr = ERR_NOMAL Then
+                    If chekerr = ERR_NORMAL Then
                         GoTo NextRec
 
                     ElseIf m_Check = 1 Then
@@ -344,7 +344,7 @@ Partial Public Class FontCheck
                             chekerr = chekFontHF(gethfname, FontName(idx), FonstSize(idx), HFFontcolor(idx))
 
                             '正常
-                            If chekerr = ERR_NOMAL Then
+                            If chekerr = ERR_NORMAL Then
                                 Continue For
                             ElseIf m_Check = 1 Then
                                 If FontErrDisplayHF(chekerr, strHFname, gethfname, FontName(idx), FonstSize(idx)) Then
@@ -373,7 +373,7 @@ Partial Public Class FontCheck
                             chekerr = chekFontHF(HFFontName(idx), FontName(idx), FonstSize(idx), HFFontcolor(idx))
 
                             '正常
-                            If chekerr = ERR_NOMAL Then
+                            If chekerr = ERR_NORMAL Then
                                 Continue For
                             ElseIf m_Check = 1 Then
                                 If FontErrDisplayHF(chekerr, strHFname, HFFontName(idx), FontName(idx), FonstSize(idx)) Then

@@ -69,7 +69,7 @@ Partial Public Class FontCheck
 
     End Function
     Public Function FontCheckDBCollation(ByVal character As Object) As Integer
-        Dim result As Integer = ERR_NOMAL
+        Dim result As Integer = ERR_NORMAL
         Dim tmpFontName As String
         Dim RFont As Byte
         Dim GFont As Byte
@@ -105,7 +105,7 @@ Partial Public Class FontCheck
                              character.Font.size)) _
                     And (IsDBNull(m_FontdataSet.Tables(0).Rows(i)("FontColor")) Or character.Font.Color = RGB(RFont, GFont, BFont)) Then
                     'NULLか色が一致していればＯＫ
-                    result = ERR_NOMAL
+                    result = ERR_NORMAL
                     Exit Try
                 End If
             Next

@@ -157,7 +157,7 @@ Partial Public Class FontCheck
     ''' フォントチェックを一括で行なう
     ''' </summary>
     Private Function FontCheckAll() As Integer
-        Dim Ret As Integer = ERR_NOMAL             'エラー
+        Dim Ret As Integer = ERR_NORMAL             'エラー
         Dim frm As welsaVan.ProgressDialog = Nothing
 
         Try
@@ -170,7 +170,7 @@ Partial Public Class FontCheck
             If False = SaveDocument(1) Then Exit Function
             '-------------------------------------------------------------------------
             m_yesno = MsgBox(MSG_FONTCHK_ALL_CONFIRM, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)
-            ' On "No" the function exits early, and the Finally block still returns ERR_NOMAL.
+            ' On "No" the function exits early, and the Finally block still returns ERR_NORMAL.
             If m_yesno = MsgBoxResult.No Then
                 Exit Function         'Cancelが選択されたとき
             End If
@@ -244,7 +244,7 @@ Partial Public Class FontCheck
         ReDim m_strFontErrorName(0)            'フォントエラー内容配列
         ReDim m_strHeadErrorName(0)            '表題エラー内容配列
         ReDim m_strHeadErrorIchi(0)            '表題エラー箇所配列
-        Dim Ret As Integer = ERR_NOMAL             'エラー
+        Dim Ret As Integer = ERR_NORMAL             'エラー
         Dim i As Integer = 0                   'カウンター
         Dim xlSheets As Microsoft.Office.Interop.Excel.Sheets = Nothing              'シートオブジェクト
         Dim xlSheet As Object = Nothing               'シートオブジェクト
@@ -352,7 +352,7 @@ Partial Public Class FontCheck
             Throw ex
         Finally
 
-            ' Ret is never changed, so ERR_NOMAL is always returned. Stopping is signalled only
+            ' Ret is never changed, so ERR_NORMAL is always returned. Stopping is signalled only
             ' through e.Cancel.
             FontCheckBatch = Ret              '終了（エラー時）
 
@@ -426,10 +426,10 @@ Partial Public Class FontCheck
                             Case 0  ' チェック可否
                                 ' ◆正規表現チェック
 
-                                Ret = ERR_NOMAL
+                                Ret = ERR_NORMAL
                                 Ret = FontCheckDBCollation(ichi)
 
-                                If Ret <> ERR_NOMAL Then
+                                If Ret <> ERR_NORMAL Then
                                     SetHighlight(Ret, ichi, "", "")
                                 End If
 
@@ -453,11 +453,11 @@ Partial Public Class FontCheck
                                 Select Case m_FontchkList
                                     Case 0  ' チェック可否
                                         ' ◆正規表現チェック
-                                        Ret = ERR_NOMAL
+                                        Ret = ERR_NORMAL
                                         Ret = FontCheckDBCollation(characters)
 
                                         ' エラー扱いのフォントは、ハイライト表示
-                                        If Ret <> ERR_NOMAL Then
+                                        If Ret <> ERR_NORMAL Then
                                             SetHighlight(Ret, characters, "", "")
                                         End If
 

@@ -408,11 +408,11 @@ Partial Public Class FontCheck : Implements IDisposable
         Dim strHFName As String = String.Empty
         Dim result As Integer
         ch = Nothing
-        result = ERR_NOMAL
+        result = ERR_NORMAL
         Try
             ' 1文字ごとに調べる
             For i = 1 To Len(character.Text)
-                result = ERR_NOMAL
+                result = ERR_NORMAL
                 ' Characters is 1-based. This takes the single character at position i.
                 ch = character.Characters(Start:=i, Length:=1)
 
@@ -420,7 +420,7 @@ Partial Public Class FontCheck : Implements IDisposable
                 If ch.text <> "" And ch.text <> " " And ch.text <> "　" And IsTarget(ch.text) Then
                     result = FontCheckDBCollation(ch)
                 End If
-                If result <> ERR_NOMAL Then
+                If result <> ERR_NORMAL Then
 
                     ' When m_Check is 1, each violation goes to FontErrDisplay instead of being
                     ' highlighted, and a False result ends the whole scan.
@@ -452,18 +452,18 @@ Partial Public Class FontCheck : Implements IDisposable
         Dim strHFName As String = String.Empty
         Dim result As Integer
         ch = Nothing
-        result = ERR_NOMAL
+        result = ERR_NORMAL
         Try
             ' 1文字ごとに調べる
             For i = 1 To Len(strText)
-                result = ERR_NOMAL
+                result = ERR_NORMAL
                 ch = character.Characters(Start:=i, Length:=1)
 
                 ' 外字かどうかのチェック
                 If ch.text <> "" And ch.text <> " " And ch.text <> "　" And IsTarget(ch.text) Then
                     result = FontCheckDBCollation(ch)
                 End If
-                If result <> ERR_NOMAL Then
+                If result <> ERR_NORMAL Then
 
                     If m_Check = 1 Then
                         str4Check = ""

@@ -55,9 +55,9 @@ Partial Public Class FontCheck
     '関数戻り値
     Private Const ERR_ABORT As Integer = 0
     ''' <summary>
-    ''' ERR_NOMAL means no violation. The other codes name the kind of violation found.
+    ''' ERR_NORMAL means no violation. The other codes name the kind of violation found.
     ''' </summary>
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
     Private Const ERR_FONT As Integer = 200
     Private Const ERR_FONT_SIZE As Integer = 210
     Private Const ERR_FONT_COLOR As Integer = 220
@@ -190,8 +190,8 @@ Partial Public Class FontCheck
     '戻値：エラー有り（違反フォント検知)
     Public Function FontCheckControl() As Integer
         ' If the walk is never started (no book, no template, no fonts), the caller receives
-        ' ERR_NOMAL.
-        Dim iRtncd As Integer = ERR_NOMAL
+        ' ERR_NORMAL.
+        Dim iRtncd As Integer = ERR_NORMAL
 
         Try
 
@@ -247,7 +247,7 @@ Partial Public Class FontCheck
     '戻値：処理結果
 
     Private Function FontCheckUni() As Integer
-        Dim iRtncd As Integer = ERR_NOMAL
+        Dim iRtncd As Integer = ERR_NORMAL
         Dim iRow As Integer = 0
 
         Dim iXlSheets As Excel.Sheets = Nothing
@@ -392,7 +392,7 @@ NextSheet:
                     If IsNumeric(strFormula) Or xlSheet.Cells(iRow, iCol).HasFormula = True Then
                         ' 数値・数式はセル単位でチェック
                         iRtncd = FontCheckDBCollation(oCell)
-                        If iRtncd <> ERR_NOMAL Then
+                        If iRtncd <> ERR_NORMAL Then
                             If FontErrDisplay(2, iRtncd, oCell, Nothing, 0, 0) = False Then
                                 bRtn = False
                                 Exit Try
@@ -406,7 +406,7 @@ NextSheet:
                             ' fonts.
                             If Not (oChar.ToString() = "") And IsTarget(oChar.Text) Then
                                 iRtncd = FontCheckDBCollation(oChar)
-                                If iRtncd <> ERR_NOMAL Then
+                                If iRtncd <> ERR_NORMAL Then
                                     ' Returning False from the display means the user stopped the
                                     ' check. The result is False and no further cells are visited.
                                     If FontErrDisplay(1, iRtncd, oCell, oChar, iChar, 0) = False Then

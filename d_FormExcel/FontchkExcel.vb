@@ -11,7 +11,7 @@ Public Class FontchkExcel : Implements IDisposable
         vbNewLine & _
         "処理が終了するまでしばらくお待ちください。"
     '== 定数 ==
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
     ''' <summary>
     ''' Matches nResult 1, with which FontSet collects names; ALL_CHECK 2 selects colouring instead.
     ''' </summary>
@@ -236,8 +236,8 @@ FONT_CHK_X:
         ''フォント名読み取り専用
         FontForm.DataGridView1.Columns(1).ReadOnly = True
         FontForm.DataGridView1.Columns(2).ReadOnly = True
-        ' ERR_NOMAL is used as the alpha value, so the selection is blue at 100 of 255 opacity.
-        FontForm.DataGridView1.Columns(2).DefaultCellStyle.SelectionBackColor = Color.FromArgb(ERR_NOMAL, Color.Blue)
+        ' ERR_NORMAL is used as the alpha value, so the selection is blue at 100 of 255 opacity.
+        FontForm.DataGridView1.Columns(2).DefaultCellStyle.SelectionBackColor = Color.FromArgb(ERR_NORMAL, Color.Blue)
 
     End Sub
 

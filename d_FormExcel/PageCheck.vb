@@ -31,7 +31,7 @@ Public Class PageCheck
     Private Const MSG_TITLE As String = "ページ設定チェック"
 
     'エラーレベル定義
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
     Private Const ERR_PAGE As Integer = 300
 
     Private Const MSG_PAGECHK_FIN As String = "最終シートまで検索しました。"               'ページ設定チェック
@@ -102,11 +102,11 @@ Public Class PageCheck
 #Region "チェック処理"
 
     ''' <summary>
-    ''' Returns ERR_NOMAL (100) when the run stops early, otherwise the result of the last sheet
+    ''' Returns ERR_NORMAL (100) when the run stops early, otherwise the result of the last sheet
     ''' checked. ERR_PAGE (300) means that sheet matched no allowed page setting.
     ''' </summary>
     Public Function PageCheckControl() As Integer
-        Dim code As Integer = ERR_NOMAL
+        Dim code As Integer = ERR_NORMAL
 
         Dim defaultPaperSizeType As Integer = 1
 
@@ -116,7 +116,7 @@ Public Class PageCheck
             If IsNothing(m_thisbook) Then
                 'ファイル選択なし
                 MsgBox(MSG_ERR_FILE_NOTHING, MsgBoxStyle.Information, MSG_TITLE)
-                ' Exit Function still runs Finally, so the return value is ERR_NOMAL.
+                ' Exit Function still runs Finally, so the return value is ERR_NORMAL.
                 Exit Function
             End If
 
@@ -172,7 +172,7 @@ Public Class PageCheck
         Dim sheetCount As Integer = 0
         Dim StartIndex As Integer = 0
 
-        Dim code As Integer = ERR_NOMAL
+        Dim code As Integer = ERR_NORMAL
 
         Try
             Dim protectAnswer As Long
@@ -242,7 +242,7 @@ Public Class PageCheck
                     ' its error message is shown.
                     sheet.Select()
                     code = CheckDBCollation(sheet.PageSetup)
-                    If ERR_NOMAL <> code Then
+                    If ERR_NORMAL <> code Then
                         ' A No answer in the message stops the scan.
                         If False = ErrDisplay(sheet) Then
                             Exit For
@@ -275,13 +275,13 @@ Public Class PageCheck
 
     ''' <summary>
     ''' Converts the sheet's margins to cm in m_Margin and compares them with each allowed row.
-    ''' Returns ERR_NOMAL on the first match, otherwise ERR_PAGE.
+    ''' Returns ERR_NORMAL on the first match, otherwise ERR_PAGE.
     ''' </summary>
     Public Function CheckDBCollation(ByVal pageSetupInfo As _
                     Microsoft.Office.Interop.Excel.PageSetup) As Integer
         Dim xlPaperSize As Integer = -1
         Dim xlOriented As Integer = -1
-        Dim code As Integer = ERR_NOMAL
+        Dim code As Integer = ERR_NORMAL
 
         Try
             ' A new object is made for each sheet. ErrDisplay reads these values afterwards,
@@ -318,7 +318,7 @@ Public Class PageCheck
                    And Size_Match(m_PagedataSet.Tables(0).Rows(i).Item("RightMargin"), m_Margin._Right) _
                    And Size_Match(m_PagedataSet.Tables(0).Rows(i).Item("HeaderMargin"), m_Margin._Header) _
                    And Size_Match(m_PagedataSet.Tables(0).Rows(i).Item("FooterMargin"), m_Margin._Footer) Then
-                    code = ERR_NOMAL
+                    code = ERR_NORMAL
                     Return code
                 End If
             Next

@@ -12,7 +12,7 @@ Imports welsaVan
 ''' (ＭＳ Ｐゴシック 11 black, ＭＳ 明朝 10 any colour) and one page setup.
 ''' </summary>
 Public Class ExcelTests
-    Private Const ERR_NOMAL As Integer = 100, ERR_FONT As Integer = 200, ERR_FONT_SIZE As Integer = 210, ERR_FONT_COLOR As Integer = 220, ERR_PAGE As Integer = 300
+    Private Const ERR_NORMAL As Integer = 100, ERR_FONT As Integer = 200, ERR_FONT_SIZE As Integer = 210, ERR_FONT_COLOR As Integer = 220, ERR_PAGE As Integer = 300
 
     Private Shared m_App As Excel.Application
 
@@ -209,10 +209,10 @@ Public Class ExcelTests
 
     ''' <summary>Size rule (FontSizeDefine 0 minimum, 1 exact, 2 maximum) with name and colour; charIndex 0 = whole cell.</summary>
     <Theory>
-    <InlineData(0, 1, 1, 1, ERR_NOMAL)>
+    <InlineData(0, 1, 1, 1, ERR_NORMAL)>
     <InlineData(0, 3, 2, 0, ERR_FONT_SIZE)>
-    <InlineData(2, 3, 2, 0, ERR_NOMAL)>
-    <InlineData(0, 1, 1, 3, ERR_NOMAL)>
+    <InlineData(2, 3, 2, 0, ERR_NORMAL)>
+    <InlineData(0, 1, 1, 3, ERR_NORMAL)>
     <InlineData(1, 1, 1, 3, ERR_FONT_SIZE)>
     <InlineData(2, 1, 1, 3, ERR_FONT_SIZE)>
     <InlineData(0, 1, 1, 5, ERR_FONT)>
@@ -229,15 +229,15 @@ Public Class ExcelTests
 
     ''' <summary>Sheet 1 is A4 portrait, margins 1.91/1.78/0.76 cm; sheet 2 A3 landscape. Nothing = no limit.</summary>
     <Theory>
-    <InlineData(0, 1, 9, 1, 1.9, 1.7, 0.7, ERR_NOMAL)>
+    <InlineData(0, 1, 9, 1, 1.9, 1.7, 0.7, ERR_NORMAL)>
     <InlineData(0, 1, 9, 1, 1.9, 1.8, 0.7, ERR_PAGE)>
-    <InlineData(1, 1, 9, 1, 1.91, 1.78, 0.76, ERR_NOMAL)>
+    <InlineData(1, 1, 9, 1, 1.91, 1.78, 0.76, ERR_NORMAL)>
     <InlineData(1, 1, 9, 1, 1.91, 1.78, 0.75, ERR_PAGE)>
-    <InlineData(2, 1, 9, 1, 2.0, 1.8, 0.8, ERR_NOMAL)>
+    <InlineData(2, 1, 9, 1, 2.0, 1.8, 0.8, ERR_NORMAL)>
     <InlineData(2, 1, 9, 1, 1.9, 1.8, 0.8, ERR_PAGE)>
-    <InlineData(1, 1, 9, 1, Nothing, Nothing, Nothing, ERR_NOMAL)>
+    <InlineData(1, 1, 9, 1, Nothing, Nothing, Nothing, ERR_NORMAL)>
     <InlineData(0, 2, 9, 1, Nothing, Nothing, Nothing, ERR_PAGE)>
-    <InlineData(0, 2, -1, -1, Nothing, Nothing, Nothing, ERR_NOMAL)>
+    <InlineData(0, 2, -1, -1, Nothing, Nothing, Nothing, ERR_NORMAL)>
     Public Sub PageCheckDBCollation_AppliesTheMarginRule(ByVal pageDef As Integer, ByVal sheet As Integer, ByVal paper As Integer, ByVal orientation As Integer, ByVal tb As Object, ByVal lr As Object, ByVal hf As Object, ByVal expected As Integer)
         Dim book As Excel.Workbook = Start(0, pageDef, paper, orientation, tb, lr, hf)
         Dim pc As New PageCheck(), ds As New DataSet
