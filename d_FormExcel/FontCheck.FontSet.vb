@@ -40,7 +40,7 @@ Partial Public Class FontCheck : Implements IDisposable
                 Else
                     Dim i As Integer
                     For i = 0 To Ribbon.DGridCount - 1
-                        If Ribbon.ChecBox(i) Then
+                        If Ribbon.CheckBox(i) Then
                             ' The first checked row whose font matches decides the colour, so a
                             ' later row with the same font is never applied.
                             If Ribbon.Fontnametbl(i) = l_strChar Then
@@ -83,7 +83,7 @@ Partial Public Class FontCheck : Implements IDisposable
                         Else
                             Dim i As Integer
                             For i = 0 To Ribbon.DGridCount - 1
-                                If Ribbon.ChecBox(i) Then
+                                If Ribbon.CheckBox(i) Then
                                     If Ribbon.Fontnametbl(i) = l_strChar Then
                                         l_Characters.Font.ColorIndex = Ribbon.ColorNotbl(i)
                                         Exit For

@@ -64,7 +64,7 @@ Partial Public Class FontCheck
         ' for that row.
         For k As Integer = 0 To Ribbon.DGridCount - 1
 
-            If Ribbon.ChecBox(k) Then
+            If Ribbon.CheckBox(k) Then
                 fontname = Ribbon.Fontnametbl(k)
                 index = strstr.IndexOf(fontname)
                 If 0 > index Then

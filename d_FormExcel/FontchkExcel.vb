@@ -88,7 +88,7 @@ Public Class FontchkExcel : Implements IDisposable
                 For i = 0 To Math.Min(Ribbon.DGridCount, 100) - 1
                     With FontForm.DataGridView1
                         hindex = .Rows.Add()
-                        .Rows(hindex).Cells(0).Value = Ribbon.ChecBox(i)
+                        .Rows(hindex).Cells(0).Value = Ribbon.CheckBox(i)
                         .Rows(hindex).Cells(1).Value = Ribbon.Fontnametbl(i)
                         .Rows(hindex).Cells(2).Style.BackColor = Ribbon.Colortbl(i)
                         .Rows(hindex).Cells(2).Style.SelectionBackColor = Ribbon.Colortbl(i)
@@ -121,7 +121,7 @@ FONT_CHK_X:
         'フォーム情報保存（FontSet・FontSetHF が参照する）
         Ribbon.DGridCount = Math.Min(FontForm.DataGridView1.Rows.Count, 100)
         For j As Integer = 0 To Ribbon.DGridCount - 1
-            Ribbon.ChecBox(j) = FontForm.DataGridView1.Rows(j).Cells(0).Value
+            Ribbon.CheckBox(j) = FontForm.DataGridView1.Rows(j).Cells(0).Value
             Ribbon.Fontnametbl(j) = FontForm.DataGridView1.Rows(j).Cells(1).Value
             Ribbon.Colortbl(j) = FontForm.DataGridView1.Rows(j).Cells(2).Style.BackColor
             Ribbon.ColorNotbl(j) = FontForm.DataGridView1.Rows(j).Cells(3).Value

@@ -36,7 +36,7 @@ Imports welsaVan
     ''' to 100. They are Shared, so all instances use one copy.
     ''' </summary>
     Public Shared DGridCount As Integer                     '   データグリッドのカウンタ
-    Public Shared ChecBox(100) As Boolean                   '   データグリッドへのチェック情報
+    Public Shared CheckBox(100) As Boolean                   '   データグリッドへのチェック情報
     Public Shared Fontnametbl(100) As String                '   フォント名
     Public Shared Colortbl(100) As System.Drawing.Color     '   フォント色
     Public Shared ColorNotbl(100) As Integer                '   色情報
@@ -102,7 +102,7 @@ Imports welsaVan
     Public Sub Ribbon_Load(ByVal ribbonUI As Microsoft.Office.Core.IRibbonUI)
         Me.m_ribbon = ribbonUI
 
-        ' The loop stops at 99, so index 100 of each table and all of ChecBox keep their values.
+        ' The loop stops at 99, so index 100 of each table and all of CheckBox keep their values.
         Dim i As Integer                                                    '   ループカウンタ
 
         '   データグリッドのカウンタを初期化
