@@ -312,7 +312,7 @@ Partial Public Class FontCheck : Implements IDisposable
 
             End If
             '別ファイル保存の確認 
-            m_yesno = MsgBox(MSG_RESULET_SAVEAS_CONFIRM, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)
+            m_yesno = MsgBox(MSG_RESULT_SAVEAS_CONFIRM, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)
             If MsgBoxResult.No = m_yesno Then
                 Exit Function
             Else
@@ -344,7 +344,7 @@ Partial Public Class FontCheck : Implements IDisposable
                 ' When a result copy is checked again, its prefix is stripped so prefixes do not
                 ' pile up. The +3 skips the three characters of " ～ ", so "ﾌｫﾝﾄﾁｪｯｸ ～ Book1.xlsx"
                 ' becomes "Book1.xlsx".
-                If (COPYFILE_NAMEHEDER = Left(strSaveFileName, Len(COPYFILE_NAMEHEDER))) And (0 <> InStr(strSaveFileName, " ～ ")) Then
+                If (COPYFILE_NAMEHEADER = Left(strSaveFileName, Len(COPYFILE_NAMEHEADER))) And (0 <> InStr(strSaveFileName, " ～ ")) Then
                     strSaveFileName = Mid(strSaveFileName, InStr(strSaveFileName, " ～ ") + 3)
                 End If
                 strFilename = strSaveFileName
@@ -355,9 +355,9 @@ Partial Public Class FontCheck : Implements IDisposable
                 ' Book1.xlsx".
                 For lngPathNo = 1 To 256
                     If 1 = lngPathNo Then
-                        strFilename = COPYFILE_NAMEHEDER & CheckSheet & m_FormName & " ～ " & strSaveFileName
+                        strFilename = COPYFILE_NAMEHEADER & CheckSheet & m_FormName & " ～ " & strSaveFileName
                     Else
-                        strFilename = COPYFILE_NAMEHEDER & CheckSheet & m_FormName & " (" & Str(lngPathNo) & ") ～ " & strSaveFileName
+                        strFilename = COPYFILE_NAMEHEADER & CheckSheet & m_FormName & " (" & Str(lngPathNo) & ") ～ " & strSaveFileName
                     End If
                     strSaveFullName = strSaveDirectory & strFilename
                     ' ファイルが存在しないときは、処理を抜ける
@@ -366,12 +366,12 @@ Partial Public Class FontCheck : Implements IDisposable
                 ' The loop counter reaches only 257 when all 256 names already exist.
                 If 256 < lngPathNo Then
 
-                    MsgBox(MSG_RESULET_SAVEAS_FILEMAX_CONFIRM, MsgBoxStyle.Information, MSG_TITLE)
+                    MsgBox(MSG_RESULT_SAVEAS_FILEMAX_CONFIRM, MsgBoxStyle.Information, MSG_TITLE)
                     Exit Function
                 Else
                     ' The user may change the name in the dialog. That name is not tested for an
                     ' existing file here.
-                    Dim strfpath As String = m_oUtility.ShowFileDialog(strFilename, System.IO.Path.GetDirectoryName(strSaveFullName), DLG_EXTENTION_FILTER, DLG_TITLE_NAME, 1)
+                    Dim strfpath As String = m_oUtility.ShowFileDialog(strFilename, System.IO.Path.GetDirectoryName(strSaveFullName), DLG_EXTENSION_FILTER, DLG_TITLE_NAME, 1)
                     If "" = strfpath Then
                         bReturn = False
                     Else

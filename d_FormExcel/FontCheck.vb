@@ -80,8 +80,8 @@ Partial Public Class FontCheck
 
     'ファイルコピー定数
     Private Const COPYFILE_MAX = 256
-    Private Const COPYFILE_NAMEHEDER As String = "ﾌｫﾝﾄﾁｪｯｸ"
-    Private Const DLG_EXTENTION_FILTER As String = _
+    Private Const COPYFILE_NAMEHEADER As String = "ﾌｫﾝﾄﾁｪｯｸ"
+    Private Const DLG_EXTENSION_FILTER As String = _
         "エクセルファイル(*.xls;*.xlsx)|*.xls;*.xlsx|すべてのファイル(*.*)|*.*"
     Private Const DLG_TITLE_NAME As String = "名前を付けて保存"
 
@@ -121,9 +121,9 @@ Partial Public Class FontCheck
         "今すぐ保存して実行しますか？"
     Private Const MSG_READONLY_CONFIRM As String = " は読み取り専用です。" & vbCrLf & _
         "［名前を付けて保存］でファイルを保存してから、再度実行してください。"
-    Private Const MSG_RESULET_SAVEAS_CONFIRM As String = "本機能はチェックされた文字を色文字で表示し別ファイルに保存します。" & vbCrLf & _
+    Private Const MSG_RESULT_SAVEAS_CONFIRM As String = "本機能はチェックされた文字を色文字で表示し別ファイルに保存します。" & vbCrLf & _
         "チェック結果を別ファイルに保存しチェックを実行しますか？" & vbCrLf
-    Private Const MSG_RESULET_SAVEAS_FILEMAX_CONFIRM As String = "１つのファイルのチェックファイル制限数を越えました。" & vbCrLf & _
+    Private Const MSG_RESULT_SAVEAS_FILEMAX_CONFIRM As String = "１つのファイルのチェックファイル制限数を越えました。" & vbCrLf & _
         "フォルダ内のチェックファイルを削除してください。"
 
 
