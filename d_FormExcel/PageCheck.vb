@@ -43,12 +43,12 @@ Public Class PageCheck
 
     Private Const MSG_PAGECHK_PAPERSIZE As String = "用紙サイズ　"                          ''エラーメッセージ出力用
     Private Const MSG_PAGECHK_DIRECTION As String = "印刷の向き　"                          ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_T As String = "上マージン　"                            ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_B As String = "下マージン　"                            ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_R As String = "右マージン　"                            ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_L As String = "左マージン　"                            ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_H As String = "ﾍｯﾀﾞﾏｰｼﾞﾝ　 "                        ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_F As String = "ﾌｯﾀﾏｰｼﾞﾝ　 "                          ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_T As String = "上マージン　"                            ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_B As String = "下マージン　"                            ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_R As String = "右マージン　"                            ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_L As String = "左マージン　"                            ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_H As String = "ﾍｯﾀﾞﾏｰｼﾞﾝ　 "                        ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_F As String = "ﾌｯﾀﾏｰｼﾞﾝ　 "                          ''エラーメッセージ出力用
     Private Const MSG_PAGECHK_DIRECTION_HORIZONTAL As String = "横"                        ''エラーメッセージ出力用
     Private Const MSG_PAGECHK_DIRECTION_VERTICAL As String = "縦"                          ''エラーメッセージ出力用
     Private Const MSG_PAGECHK_UNIT As String = " cm"
@@ -376,12 +376,12 @@ Public Class PageCheck
 
             msgval = msgval & MSG_PAGECHK_PAPERSIZE & vbTab & "：" & DB_Size & vbCrLf
             msgval = msgval & MSG_PAGECHK_DIRECTION & vbTab & "：" & DB_Oriented & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_T & vbTab & "：" & m_Margin._Top & MSG_PAGECHK_UNIT & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_B & vbTab & "：" & m_Margin._Bottom & MSG_PAGECHK_UNIT & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_L & vbTab & "：" & m_Margin._Left & MSG_PAGECHK_UNIT & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_R & vbTab & "：" & m_Margin._Right & MSG_PAGECHK_UNIT & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_H & vbTab & "：" & m_Margin._Header & MSG_PAGECHK_UNIT & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_F & vbTab & "：" & m_Margin._Footer & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_T & vbTab & "：" & m_Margin._Top & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_B & vbTab & "：" & m_Margin._Bottom & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_L & vbTab & "：" & m_Margin._Left & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_R & vbTab & "：" & m_Margin._Right & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_H & vbTab & "：" & m_Margin._Header & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_F & vbTab & "：" & m_Margin._Footer & MSG_PAGECHK_UNIT & vbCrLf
 
             msgval = msgval & vbCrLf & MSG_PAGECHK_ERR_CONFIRM_GOTO_NEXT
             m_yesno = MsgBox(msgval, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)
