@@ -163,7 +163,7 @@ Public Class PageCheck
     ''' </summary>
     Private Function Check() As Integer
 
-        Dim ret As Integer = 0
+        Dim sheetIndex As Integer = 0
         Dim PrintFlg As Boolean = False
 
         Dim sheets As Microsoft.Office.Interop.Excel.Sheets = Nothing
@@ -185,9 +185,9 @@ Public Class PageCheck
             StartIndex = m_thisbook.ActiveSheet.Index
 
             'シート数分処理を行う
-            For ret = StartIndex To sheetCount
+            For sheetIndex = StartIndex To sheetCount
                 ' Sheet indexes here are 1-based.
-                sheet = sheets(ret)
+                sheet = sheets(sheetIndex)
 
                 '処理対象判定
                 'シート保護されている場合
@@ -252,7 +252,7 @@ Public Class PageCheck
 
                 ' Reaching the last sheet always asks whether to continue from the first
                 ' sheet.
-                If sheetCount = ret Then
+                If sheetCount = sheetIndex Then
                     '最終シートの場合、先頭シートから処理継続の確認
                     m_yesno = MsgBox(MSG_PAGECHK_FIN & vbCr & MSG_PAGECHK_ERR_CONFIRM_GOTO_TOP, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)
                     If MsgBoxResult.No = m_yesno Then
@@ -261,7 +261,7 @@ Public Class PageCheck
                         ' Setting the index to 0 restarts at sheet 1, because Next adds 1
                         ' before the next pass. The loop therefore ends only through a No
                         ' answer or a No from ErrDisplay.
-                        ret = 0
+                        sheetIndex = 0
                     End If
                 End If
             Next
@@ -339,7 +339,7 @@ Public Class PageCheck
 
         Dim ret As Boolean = False
 
-        Dim tmpmachine As System.Collections.Specialized.NameValueCollection
+        Dim paperSizes As System.Collections.Specialized.NameValueCollection
         Dim DB_Size As String
         Dim DB_Oriented As String
 
@@ -352,17 +352,17 @@ Public Class PageCheck
 
             Dim pageSetupInfo As Object = xlSheet.PageSetup
             '用紙サイズ
-            tmpmachine = m_oUtility._PaperSize
+            paperSizes = m_oUtility._PaperSize
             Dim i As Integer
             ' The paper size name is the key whose value equals the sheet's size. When no key
             ' matches, the name is left blank.
-            For i = 0 To tmpmachine.Count - 1
-                If xlSheet.PageSetup.PaperSize = tmpmachine.Get(i) Then
-                    DB_Size = tmpmachine.GetKey(i)
+            For i = 0 To paperSizes.Count - 1
+                If xlSheet.PageSetup.PaperSize = paperSizes.Get(i) Then
+                    DB_Size = paperSizes.GetKey(i)
                     Exit For
                 End If
             Next
-            tmpmachine = Nothing
+            paperSizes = Nothing
             '印刷の向き
             If pageSetupInfo.Orientation = Microsoft.Office.Interop.Excel.XlPageOrientation.xlLandscape Then
                 DB_Oriented = MSG_PAGECHK_DIRECTION_HORIZONTAL

@@ -106,12 +106,12 @@ Public Class PagechkExcel
         initGridPage()
 
         Dim bTarget As Boolean
-        Dim flg As Integer
+        Dim sheetIndex As Integer
         Dim row As Integer
 
-        ' flg is the 1-based position of the sheet in Sheets and is also the number shown in
+        ' sheetIndex is the 1-based position of the sheet in Sheets and is also the number shown in
         ' column 0.
-        flg = 0
+        sheetIndex = 0
         bTarget = False
 
         '変数をオブジェクト型で宣言
@@ -128,8 +128,8 @@ Public Class PagechkExcel
 
             ' Excel collections start at 1, so the loop runs 1 to Count. With zero sheets no rows
             ' are added.
-            For flg = 1 To sheetCount
-                sheet = sheets(flg)
+            For sheetIndex = 1 To sheetCount
+                sheet = sheets(sheetIndex)
                 'シートの保護チェック
                 If True = sheet.ProtectContents Then
                     MsgBox("[" & sheet.Name & "]" & MSG_PAGECHK_SHEET_PROTECT, MsgBoxStyle.Information, MSG_TITLE)
@@ -161,7 +161,7 @@ Public Class PagechkExcel
 
                         ' The number is the sheet's position, not a running count, so numbers skip
                         ' wherever a sheet was left out.
-                        PageForm.DataGridView6.Rows(row).Cells(0).Value = flg
+                        PageForm.DataGridView6.Rows(row).Cells(0).Value = sheetIndex
                         ' The paper size stays empty when PaperSize matches no value in
                         ' _PaperSize.
                         PageForm.DataGridView6.Rows(row).Cells(1).Value = String.Empty
@@ -210,7 +210,7 @@ Public Class PagechkExcel
                         End With
                     End If
                 End If
-            Next flg
+            Next sheetIndex
 
             ' Sorting is turned off so the rows stay in sheet order.
             For Each col In PageForm.DataGridView6.Columns
