@@ -5,14 +5,14 @@ Imports System.Drawing
 
 Partial Public Class FontCheck : Implements IDisposable
 
-    Public Function chekFontHF(ByVal strMoji As String, ByVal strFontName As String, ByVal strFontSize As String, ByVal strFontColor As Object) As Integer
+    Public Function checkFontHF(ByVal strMoji As String, ByVal strFontName As String, ByVal strFontSize As String, ByVal strFontColor As Object) As Integer
 
         Dim strCheckFont As String
         Dim igSize As Integer
         Dim i As Integer, rcnt As Integer, intColor As Integer
         Dim C_R As Byte, C_G As Byte, C_B As Byte
 
-        chekFontHF = ERR_NORMAL
+        checkFontHF = ERR_NORMAL
 
         igSize = 0
         Try
@@ -41,7 +41,7 @@ Partial Public Class FontCheck : Implements IDisposable
                 If (strCheckFont = "" Or FONTNAME = strCheckFont) And _
                 SizeMatching(m_FontdataSet.Tables(0).Rows(i)("FontSize"), CDec(strFontSize)) = True And _
                  (IsDBNull(m_FontdataSet.Tables(0).Rows(i)("FontColor")) Or intColor = RGB(C_R, C_G, C_B)) Then
-                    chekFontHF = ERR_NORMAL
+                    checkFontHF = ERR_NORMAL
                     GoTo PROC_EXIT
 
                 End If
@@ -56,7 +56,7 @@ Partial Public Class FontCheck : Implements IDisposable
                 If strCheckFont = "" Or FONTNAME = strCheckFont Then
                     igSize = 1
                     If SizeMatching(m_FontdataSet.Tables(0).Rows(rcnt)("FontSize"), CDec(strFontSize)) = True Then
-                        chekFontHF = ERR_FONT_COLOR
+                        checkFontHF = ERR_FONT_COLOR
                         GoTo PROC_EXIT
 
                     End If
@@ -64,12 +64,12 @@ Partial Public Class FontCheck : Implements IDisposable
             Next
             ' 名前が一致しない
             If igSize = 0 Then
-                chekFontHF = ERR_FONT
+                checkFontHF = ERR_FONT
                 GoTo PROC_EXIT
 
             Else
                 ' At least one row matched the name, but none matched the size.
-                chekFontHF = ERR_FONT_SIZE
+                checkFontHF = ERR_FONT_SIZE
                 GoTo PROC_EXIT
 
             End If

@@ -14,7 +14,7 @@ Partial Public Class FontCheck
     ''' <param name="Dic">使用フォントリストの格納先</param>
     ''' <returns>戻り値</returns>
     Private Function checkHF(ByVal strHF As Object, ByVal strHFname As String, ByRef Dic As Dictionary(Of String, String)) As Boolean
-        Dim chekerr As Integer = 0
+        Dim checkErr As Integer = 0
         Dim flg As Boolean = True
         Dim sts As Boolean = True
         '空はチェックしない
@@ -28,11 +28,11 @@ Partial Public Class FontCheck
 
             Dim FontName() As String = New String(0) {}
             Dim FontTrim() As String
-            Dim FonstSize() As String = New String(0) {}
+            Dim FontSize() As String = New String(0) {}
             Dim FontAttr() As String = New String(0) {}
             Dim BaseName As String
             Dim BaseSize As String
-            Dim BaseClor As String
+            Dim BaseColor As String
             Dim BaseAttr As String
 
             ' These five arrays run in parallel, with one slot per text run. newcell is the next
@@ -64,10 +64,10 @@ Partial Public Class FontCheck
 
             Dim reg3 As Object = CreateObject("VBScript.RegExp")
 
-            Dim fso As Object = CreateObject("VBScript.RegExp")
+            Dim regColor As Object = CreateObject("VBScript.RegExp")
             ' VBScript alternation takes the first branch that matches, so the longer &P+n and
             ' &P-n branches must stay ahead of the bare &P. &K must be followed by exactly six
-            ' characters. Codes listed here but not in reg1, reg2, reg3 or fso (&P, &D, &T, &F,
+            ' characters. Codes listed here but not in reg1, reg2, reg3 or regColor (&P, &D, &T, &F,
             ' &A, &N, &&, &G, &Z) become text runs of their own.
             reg.Pattern = "\&""(.+?)""|\&(\d+)|\&P\+\d+|\&P\-\d+|\&D|\&T|\&F|\&A|\&P|\&N|\&\&|\&E|\&U|\&S|\&L|\&C|\&R|\&B|\&I|\&O|\&H|\&X|\&Y|&Z|&G|\&K......"
             '&PO or &PE or &P+99 or &P-99
@@ -89,9 +89,9 @@ Partial Public Class FontCheck
 
 
             ''\\ファイル名 &Fなど含んでいた場合NG
-            fso.Pattern = "\&K......"
-            fso.Global = True
-            fso.IgnoreCase = False
+            regColor.Pattern = "\&K......"
+            regColor.Global = True
+            regColor.IgnoreCase = False
 
             Matchhf = reg.Execute(strHF)   'シート名
 
@@ -99,7 +99,7 @@ Partial Public Class FontCheck
             With CType(m_thisbook.Styles("Normal"), Excel.Style).Font
                 BaseName = CType(.Name, String)
                 BaseSize = CStr(.Size)
-                BaseClor = CType(.Color, String)
+                BaseColor = CType(.Color, String)
 
                 '太字属性のを変数に代入
                 BaseAttr = ""
@@ -130,15 +130,15 @@ Partial Public Class FontCheck
                 ' value does nothing.
                 If m_FontchkList = 0 Then
 
-                    chekerr = chekFontHF(strHF, BaseName, BaseSize, BaseClor)
+                    checkErr = checkFontHF(strHF, BaseName, BaseSize, BaseColor)
 
                     '正常
-                    If chekerr = ERR_NORMAL Then
+                    If checkErr = ERR_NORMAL Then
                         GoTo NextRec
 
                     ElseIf m_Check = 1 Then
 
-                        If FontErrDisplayHF(chekerr, strHFname, strHF, BaseName, BaseSize) Then
+                        If FontErrDisplayHF(checkErr, strHFname, strHF, BaseName, BaseSize) Then
                             'OK
                             GoTo NextRec
                         Else
@@ -146,7 +146,7 @@ Partial Public Class FontCheck
                             Return False
                         End If
                     Else
-                        SetHighlight(chekerr, Nothing, BaseName, strHFname)
+                        SetHighlight(checkErr, Nothing, BaseName, strHFname)
                     End If
                 ElseIf m_FontchkList = 1 Then  '使用フォントリスト出し
                     Dim fn As String = BaseName
@@ -174,7 +174,7 @@ Partial Public Class FontCheck
                 reFontTrim = BaseName
                 reFontsize = BaseSize
                 reFontAttr = BaseAttr
-                reFontColor = BaseClor
+                reFontColor = BaseColor
 
 
                 For idx = 0 To Matchhf.count - 1
@@ -228,7 +228,7 @@ Partial Public Class FontCheck
                             End If
                         End If
                         bHFMatch = True
-                    ElseIf fso.Test(fontList.Value) Then    '&K 色指定
+                    ElseIf regColor.Test(fontList.Value) Then    '&K 色指定
                         ' The hex pairs are reversed from RRGGBB to BBGGRR. For example, &KFF0000
                         ' gives "0000FF".
                         reFontColor = Mid(fontList.Value, 7, 2) & Mid(fontList.Value, 5, 2) & Mid(fontList.Value, 3, 2)
@@ -249,13 +249,13 @@ Partial Public Class FontCheck
                         If bHFMatch = False Then
                             ReDim Preserve HFFontName(newcell)
                             ReDim Preserve FontName(newcell)
-                            ReDim Preserve FonstSize(newcell)
+                            ReDim Preserve FontSize(newcell)
                             ReDim Preserve FontAttr(newcell)
                             ReDim Preserve HFFontcolor(newcell)
 
                             HFFontName(newcell) = Mid(strHF, i, fontList.Length)
                             FontName(newcell) = reFontTrim
-                            FonstSize(newcell) = reFontsize
+                            FontSize(newcell) = reFontsize
                             FontAttr(newcell) = reFontAttr
                             HFFontcolor(newcell) = reFontColor
                             newcell = newcell + 1
@@ -271,14 +271,14 @@ Partial Public Class FontCheck
 
                         ReDim Preserve HFFontName(newcell)
                         ReDim Preserve FontName(newcell)
-                        ReDim Preserve FonstSize(newcell)
+                        ReDim Preserve FontSize(newcell)
                         ReDim Preserve FontAttr(newcell)
                         ReDim Preserve HFFontcolor(newcell)
 
                         HFFontName(newcell) = Mid(strHF, i, fontList.FirstIndex + 1 - i)
 
                         FontName(newcell) = refont
-                        FonstSize(newcell) = resize
+                        FontSize(newcell) = resize
                         FontAttr(newcell) = reBold
                         HFFontcolor(newcell) = recolor
 
@@ -292,14 +292,14 @@ Partial Public Class FontCheck
                         If bHFMatch = False Then
                             ReDim Preserve HFFontName(newcell)
                             ReDim Preserve FontName(newcell)
-                            ReDim Preserve FonstSize(newcell)
+                            ReDim Preserve FontSize(newcell)
                             ReDim Preserve FontAttr(newcell)
                             ReDim Preserve HFFontcolor(newcell)
 
                             HFFontName(newcell) = Mid(strHF, i, fontList.Length)
 
                             FontName(newcell) = reFontTrim
-                            FonstSize(newcell) = reFontsize
+                            FontSize(newcell) = reFontsize
                             FontAttr(newcell) = reFontAttr
                             HFFontcolor(newcell) = reFontColor
                             newcell = newcell + 1
@@ -314,14 +314,14 @@ Partial Public Class FontCheck
                     ' so "abc" is recorded as bold.
                     ReDim Preserve HFFontName(newcell)
                     ReDim Preserve FontName(newcell)
-                    ReDim Preserve FonstSize(newcell)
+                    ReDim Preserve FontSize(newcell)
                     ReDim Preserve FontAttr(newcell)
                     ReDim Preserve HFFontcolor(newcell)
                     i = nLen
                     HFFontName(newcell) = Mid(strHF, i, Len(strHF) + 1 - i)
 
                     FontName(newcell) = reFontTrim
-                    FonstSize(newcell) = reFontsize
+                    FontSize(newcell) = reFontsize
                     FontAttr(newcell) = reFontAttr
                     HFFontcolor(newcell) = reFontColor
                 End If
@@ -341,13 +341,13 @@ Partial Public Class FontCheck
 
                         If m_FontchkList = 0 Then
 
-                            chekerr = chekFontHF(gethfname, FontName(idx), FonstSize(idx), HFFontcolor(idx))
+                            checkErr = checkFontHF(gethfname, FontName(idx), FontSize(idx), HFFontcolor(idx))
 
                             '正常
-                            If chekerr = ERR_NORMAL Then
+                            If checkErr = ERR_NORMAL Then
                                 Continue For
                             ElseIf m_Check = 1 Then
-                                If FontErrDisplayHF(chekerr, strHFname, gethfname, FontName(idx), FonstSize(idx)) Then
+                                If FontErrDisplayHF(checkErr, strHFname, gethfname, FontName(idx), FontSize(idx)) Then
                                     'OK
                                     Continue For
                                 Else
@@ -355,7 +355,7 @@ Partial Public Class FontCheck
                                     Return False
                                 End If
                             Else
-                                SetHighlight(chekerr, Nothing, FontName(idx), strHFname)
+                                SetHighlight(checkErr, Nothing, FontName(idx), strHFname)
                             End If
                         ElseIf m_FontchkList = 1 Then  '使用フォントリスト出し
                             Dim fn As String = FontName(idx)
@@ -370,13 +370,13 @@ Partial Public Class FontCheck
                     Else
                         If m_FontchkList = 0 Then
 
-                            chekerr = chekFontHF(HFFontName(idx), FontName(idx), FonstSize(idx), HFFontcolor(idx))
+                            checkErr = checkFontHF(HFFontName(idx), FontName(idx), FontSize(idx), HFFontcolor(idx))
 
                             '正常
-                            If chekerr = ERR_NORMAL Then
+                            If checkErr = ERR_NORMAL Then
                                 Continue For
                             ElseIf m_Check = 1 Then
-                                If FontErrDisplayHF(chekerr, strHFname, HFFontName(idx), FontName(idx), FonstSize(idx)) Then
+                                If FontErrDisplayHF(checkErr, strHFname, HFFontName(idx), FontName(idx), FontSize(idx)) Then
                                     'OK
                                     Continue For
                                 Else
@@ -384,7 +384,7 @@ Partial Public Class FontCheck
                                     Return False
                                 End If
                             Else
-                                SetHighlight(chekerr, Nothing, FontName(idx), strHFname)
+                                SetHighlight(checkErr, Nothing, FontName(idx), strHFname)
                             End If
                         ElseIf m_FontchkList = 1 Then  '使用フォントリスト出し
                             Dim fn As String = FontName(idx)
