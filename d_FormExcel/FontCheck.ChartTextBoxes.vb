@@ -22,11 +22,11 @@ Partial Public Class FontCheck
                 xlSheet.ChartObjects(i).Activate()
 
                 For j As Integer = 1 To xlSheet.ChartObjects(i).chart.Shapes.count
-                    Dim objRowElement As Object = xlSheet.ChartObjects(i).chart.Shapes(j).TextFrame
+                    Dim objTextFrame As Object = xlSheet.ChartObjects(i).chart.Shapes(j).TextFrame
 
                     ' Text boxes with no text skip the font check and count as passing.
-                    If objRowElement.Characters.Text <> "" Then
-                        If checkChara2(objRowElement.Characters.Text, objRowElement, 14) = False Then
+                    If objTextFrame.Characters.Text <> "" Then
+                        If checkChara2(objTextFrame.Characters.Text, objTextFrame, 14) = False Then
                             GoTo Line_Exit
                         End If
                     End If

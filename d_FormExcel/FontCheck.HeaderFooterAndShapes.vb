@@ -36,7 +36,7 @@ Partial Public Class FontCheck
         Dim kagion As Integer
         Dim fontname As String
         Dim fontnameNo As String
-        Dim hasOverRange As Boolean
+        Dim hasInserted As Boolean
         Dim IndexK As Integer
         Dim IndexFont As Integer
         Dim IndexEndEx As Integer
@@ -58,7 +58,7 @@ Partial Public Class FontCheck
         ' offsets and Remove(..., 8) below rely on that.
         strColor = "&K" + Mid(strColor, 5, 2) + Mid(strColor, 3, 2) + Mid(strColor, 1, 2)
 
-        hasOverRange = False
+        hasInserted = False
 
         ' Only ticked rows are applied, in grid order, each with the colour HedColorselect gives
         ' for that row.
@@ -75,20 +75,20 @@ Partial Public Class FontCheck
                         If strstr.StartsWith("&""") Then
                         Else
                             strstr = strstr.Insert(0, HedColorselect(Ribbon.ColorNotbl(k)))
-                            hasOverRange = True
+                            hasInserted = True
                             kagion = 0
-                            GoTo JAMP1
+                            GoTo JUMP1
                         End If
                     End If
-                    GoTo JAMP3
+                    GoTo JUMP3
                 Else
                     kagion = strstr.IndexOf("""", index + Len(fontname))
                 End If
                 '先頭にフォント指定が無い場合は追加する
-                GoTo JAMP2
-JAMP0:
+                GoTo JUMP2
+JUMP0:
                 strstr = strstr.Insert(kagion + 1, HedColorselect(Ribbon.ColorNotbl(k)))
-                hasOverRange = True
+                hasInserted = True
                 ' A font code is "&"" followed by the name, so a Normal colour code written just
                 ' before it starts 10 characters ahead of the name. That code is dropped, and
                 ' kagion moves back 8 to stay on the same quote.
@@ -100,7 +100,7 @@ JAMP0:
                     End If
                 End If
 
-JAMP1:
+JUMP1:
                 Do
                     ' The searches start 8 past kagion so they skip the colour code just inserted.
                     ' Later colour codes that come before the next font code are removed so they
@@ -141,18 +141,18 @@ JAMP1:
                     index = -1
                 End If
 
-JAMP2:
+JUMP2:
                 If 0 <= index Then
-                    GoTo JAMP0
+                    GoTo JUMP0
                 End If
             End If
 
-JAMP3:
+JUMP3:
         Next
 
         ' The text is written back only if something was inserted and the text, string1 and
         ' string2 together stay within 255 characters. Otherwise strHF keeps its old value.
-        If hasOverRange Then
+        If hasInserted Then
             '文字数チェック
             If Len(strstr) + Len(string1) + Len(string2) > 255 Then
                 MessageBox.Show(HdFdname & "文字数が超えました。チェックは行えません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
