@@ -44,7 +44,7 @@ Partial Public Class FontCheck
                         If Me.m_FontchkList = 0 Then
                             ' The first failing shape ends the whole check, and the remaining
                             ' charts are not examined.
-                            If Not checkChara2(gr.Characters.Text, gr, 14) Then
+                            If Not checkChara2(gr.Characters.Text, gr, EXCEL_ITEM_GRAPH_TEXTBOX) Then
                                 Exit Function
                             End If
                         Else

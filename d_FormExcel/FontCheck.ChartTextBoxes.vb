@@ -26,7 +26,7 @@ Partial Public Class FontCheck
 
                     ' Text boxes with no text skip the font check and count as passing.
                     If objTextFrame.Characters.Text <> "" Then
-                        If checkChara2(objTextFrame.Characters.Text, objTextFrame, 14) = False Then
+                        If checkChara2(objTextFrame.Characters.Text, objTextFrame, EXCEL_ITEM_GRAPH_TEXTBOX) = False Then
                             GoTo Line_Exit
                         End If
                     End If

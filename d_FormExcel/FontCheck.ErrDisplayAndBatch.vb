@@ -122,29 +122,29 @@ Partial Public Class FontCheck
         Dim strRet As String = String.Empty
 
         Select Case nCode
-            Case 9                                                                      'グラフタイトル
+            Case EXCEL_ITEM_GRAPH_TITLE                                                 'グラフタイトル
                 strRet = CHART_GRAPH_TITLE
-            Case 10                                                                     'グラフX軸タイトル
+            Case EXCEL_ITEM_GRAPH_XLABEL                                                'グラフX軸タイトル
                 strRet = CHART_GRAPH_XLABEL
-            Case 11                                                                     '〃
+            Case EXCEL_ITEM_GRAPH_YLABEL                                                '〃
                 strRet = CHART_GRAPH_YLABEL
-            Case 12                                                                     '〃
+            Case EXCEL_ITEM_GRAPH_ZLABEL                                                '〃
                 strRet = CHART_GRAPH_ZLABEL
-            Case 5                                                                      'グラフX軸
+            Case EXCEL_ITEM_GRAPH_CATEGORY                                              'グラフX軸
                 strRet = CHART_GRAPH_CATEGORY
-            Case 6                                                                      '〃
+            Case EXCEL_ITEM_GRAPH_VALUE                                                 '〃
                 strRet = CHART_GRAPH_VALUE
-            Case 7                                                                      '〃
+            Case EXCEL_ITEM_GRAPH_SERIESAXIS                                            '〃
                 strRet = CHART_GRAPH_SERIESAXIS
-            Case 8                                                                      '〃
+            Case EXCEL_ITEM_GRAPH_LEGEND                                                '〃
                 strRet = CHART_GRAPH_LEGEND
-            Case 2                                                                      'テキストボックス
+            Case EXCEL_ITEM_TEXTBOX                                                     'テキストボックス
                 strRet = CHART_TEXTBOX
-            Case 13                                                                     'コメント
+            Case EXCEL_ITEM_COMMENT                                                     'コメント
                 strRet = CHART_COMMENT
-            Case 3                                                                      'ワードアート
+            Case EXCEL_ITEM_WORDART                                                     'ワードアート
                 strRet = CHART_WORDART
-            Case 14
+            Case EXCEL_ITEM_GRAPH_TEXTBOX
                 strRet = "グラフ・テキストボックス"
             Case Else
                 strRet = ""

@@ -269,7 +269,7 @@ JUMP3:
                     If m_FontchkList = 0 Then
                         ' When checkChara returns False, Exit Try leaves blnResult False, so the
                         ' caller sees that the scan was stopped.
-                        If Not checkChara(objDrawing, 2) Then Exit Try
+                        If Not checkChara(objDrawing, EXCEL_ITEM_TEXTBOX) Then Exit Try
                     Else
                         FontSet(m_FontchkList, objDrawing.Text, objDrawing, DIC)
                     End If
@@ -281,7 +281,7 @@ JUMP3:
                         If xlSheet.Shapes.Item(intShape).GroupItems(i).type = Microsoft.Office.Core.MsoShapeType.msoTextBox Then
                             objDrawing = xlSheet.Shapes.Item(intShape).GroupItems(i).DrawingObject
                             If m_FontchkList = 0 Then
-                                If Not checkChara(objDrawing, 2) Then Exit Try
+                                If Not checkChara(objDrawing, EXCEL_ITEM_TEXTBOX) Then Exit Try
                             Else
                                 FontSet(m_FontchkList, objDrawing.Text, objDrawing, DIC)
                             End If
@@ -293,7 +293,7 @@ JUMP3:
                 If xlSheet.Shapes.Item(intShape).Type = Microsoft.Office.Core.MsoShapeType.msoComment Then
                     objDrawing = xlSheet.Shapes.Item(intShape).DrawingObject
                     If m_FontchkList = 0 Then
-                        If Not checkChara(objDrawing, 13) Then Exit Try
+                        If Not checkChara(objDrawing, EXCEL_ITEM_COMMENT) Then Exit Try
                     Else
                         FontSet(m_FontchkList, objDrawing.Text, objDrawing, DIC)
                     End If
