@@ -148,7 +148,7 @@ Partial Public Class FontCheck : Implements IDisposable
             Select Case nResult
                 Case ERR_FONT
                     If Not IsNothing(objChar) Then
-                        objChar.Font.ColorIndex = 7L ' pink
+                        objChar.Font.ColorIndex = COLOR_ERR_FONT ' pink
                     End If
                     m_FontErrorCount = m_FontErrorCount + 1
 
@@ -189,7 +189,7 @@ Partial Public Class FontCheck : Implements IDisposable
                     End If
                 Case ERR_FONT_SIZE
                     If Not IsNothing(objChar) Then
-                        objChar.Font.ColorIndex = 6L ' yellow
+                        objChar.Font.ColorIndex = COLOR_ERR_FONTSIZE ' yellow
                     End If
                     m_SizeErrorCount = m_SizeErrorCount + 1
 
@@ -211,7 +211,7 @@ Partial Public Class FontCheck : Implements IDisposable
                     End If
                 Case ERR_FONT_COLOR
                     If Not IsNothing(objChar) Then
-                        objChar.Font.ColorIndex = 8L ' light blue
+                        objChar.Font.ColorIndex = COLOR_ERR_FONTCOLOR ' light blue
                     End If
                     m_ColorErrorCount = m_ColorErrorCount + 1
 
@@ -219,7 +219,7 @@ Partial Public Class FontCheck : Implements IDisposable
                     If pFont <> "" Then
                         bCheck = False
                         For i = 0 To UBound(m_strHeadErrorName) - 1
-                            If m_strHeadErrorName(i) = "色" Then
+                            If m_strHeadErrorName(i) = MSG_FONTCHK_COLOR Then
                                 bCheck = True
                                 Exit For
                             End If
@@ -228,14 +228,14 @@ Partial Public Class FontCheck : Implements IDisposable
                         If Not bCheck Then
                             i = UBound(m_strHeadErrorName)
                             ReDim Preserve m_strHeadErrorName(i + 1)
-                            m_strHeadErrorName(i) = "色"
+                            m_strHeadErrorName(i) = MSG_FONTCHK_COLOR
                         End If
                     End If
                 ' Unknown result codes are coloured but added to no counter, so they never appear
                 ' in the summary totals.
                 Case Else
                     If Not IsNothing(objChar) Then
-                        objChar.Font.ColorIndex = 4L ' green
+                        objChar.Font.ColorIndex = COLOR_ERR_OTHER ' green
                     End If
             End Select
 
