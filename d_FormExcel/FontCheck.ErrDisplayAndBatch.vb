@@ -69,7 +69,7 @@ Partial Public Class FontCheck
             End If
 
             'グラフグループ問わず、エラータイトル設定。
-            stMsg = "使用不可の文字が含まれています。" & vbCrLf
+            stMsg = MSG_FONTCHK_ERR_FONT_EXISTS & vbCrLf
             ' getChartType returns an empty string for unknown codes, and then no type line is
             ' shown.
             If strChartType <> "" Then

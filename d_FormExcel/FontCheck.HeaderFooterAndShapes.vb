@@ -223,20 +223,20 @@ JUMP3:
         Dim strMessage As String = String.Empty
         Try
 
-            strMessage = "使用不可の文字が含まれています。" & vbCrLf & vbCrLf
-            strMessage = strMessage & "場所" & vbTab & "：" & strHFName & vbCrLf
+            strMessage = MSG_FONTCHK_ERR_FONT_EXISTS & vbCrLf & vbCrLf
+            strMessage = strMessage & MSG_FONTCHK_FONT_POSITION & vbTab & "：" & strHFName & vbCrLf
             ' Any other nResult adds no violation line to the message.
             Select Case nResult
                 Case ERR_FONT
-                    strMessage = strMessage & "違反" & vbTab & "：フォント" & vbCrLf
+                    strMessage = strMessage & MSG_FONTCHK_FONT_VIOLATION & vbTab & "：フォント" & vbCrLf
                 Case ERR_FONT_SIZE
-                    strMessage = strMessage & "違反" & vbTab & "：サイズ" & vbCrLf
+                    strMessage = strMessage & MSG_FONTCHK_FONT_VIOLATION & vbTab & "：サイズ" & vbCrLf
                 Case ERR_FONT_COLOR
-                    strMessage = strMessage & "違反" & vbTab & "：色" & vbCrLf
+                    strMessage = strMessage & MSG_FONTCHK_FONT_VIOLATION & vbTab & "：色" & vbCrLf
             End Select
-            strMessage = strMessage & "文字" & vbTab & "：" & strMoji & vbCrLf
-            strMessage = strMessage & "フォント" & vbTab & "：" & strFont & vbCrLf
-            strMessage = strMessage & "サイズ" & vbTab & "：" & strSize & vbCrLf & vbCrLf & "次を検索しますか？"
+            strMessage = strMessage & MSG_FONTCHK_CHARACTER & vbTab & "：" & strMoji & vbCrLf
+            strMessage = strMessage & MSG_FONTCHK_FONT & vbTab & "：" & strFont & vbCrLf
+            strMessage = strMessage & MSG_FONTCHK_SIZE & vbTab & "：" & strSize & vbCrLf & vbCrLf & MSG_FONTCHK_CONFIRM_GOTO_NEXT
 
             'strMessageの内容をパネルに表示し,ボタンがクリックされたとき戻り値を取得
             m_yesno = MsgBox(strMessage, (MsgBoxStyle.YesNo Or MsgBoxStyle.Question), MSG_TITLE)

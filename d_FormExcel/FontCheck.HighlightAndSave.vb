@@ -37,7 +37,7 @@ Partial Public Class FontCheck : Implements IDisposable
             ' another result code is not part of it.
             lngTotalErrKensu = m_FontErrorCount + m_SizeErrorCount + m_ColorErrorCount
             If 0 = lngTotalErrKensu Then
-                MsgBox(strMsg & "違反はありませんでした。", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, MSG_TITLE)
+                MsgBox(strMsg & MSG_FONTCHK_ALL_ERR_NOT_EXISTS, MsgBoxStyle.OkOnly + MsgBoxStyle.Information, MSG_TITLE)
                 Exit Sub
             Else
                 strMsg = strMsg & CStr(lngTotalErrKensu) & MSG_FONTCHK_ALL_ERR_EXISTS
