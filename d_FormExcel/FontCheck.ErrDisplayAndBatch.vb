@@ -190,11 +190,11 @@ Partial Public Class FontCheck
             Select Case frm.ShowDialog
                 Case DialogResult.OK                'cancel = false ⇒ OK
                     ' Success
-                    FontErrAllDisplay(2)
+                    FontErrAllDisplay(SYORI_END)
 
                 Case DialogResult.Cancel            'cancel = true   ⇒ キャンセル
                     ' キャンセル、エラー時
-                    FontErrAllDisplay(1)
+                    FontErrAllDisplay(SYORI_STOP)
 
                 Case DialogResult.Abort
 
@@ -269,7 +269,7 @@ Partial Public Class FontCheck
                 xlSheet.Activate()
 
                 '進捗状況を表示
-                SubProgress(1, shtCntMax, i, "")
+                SubProgress(PB_BOOK, shtCntMax, i, "")
                 ' Cancellation is checked after each progress update, before the sheet is touched.
                 If m_bw.CancellationPending Then
                     e.Cancel = True
@@ -291,7 +291,7 @@ Partial Public Class FontCheck
                     '非表示になってないかチェック
                     If IsVisible(xlSheet) Then
                         '対象シートを表示
-                        SubProgress(2, 0, 0, "")
+                        SubProgress(PB_SHEET, 0, 0, "")
                         xlSheet.Select()
 
                         ' Only worksheets get the cell-by-cell check. Every other sheet type goes
@@ -343,7 +343,7 @@ Partial Public Class FontCheck
                     End If
 
                     '進捗状況を表示
-                    SubProgress(2, 0, 0, "")
+                    SubProgress(PB_SHEET, 0, 0, "")
                 End If
 
             Next
@@ -438,12 +438,12 @@ Partial Public Class FontCheck
                         End Select
 
                         ' A whole-cell check counts as finished at once, so 10 of 10 is reported.
-                        SubProgress(3, 10, 10, "")
+                        SubProgress(PB_CELL, 10, 10, "")
 
                         ' ◆セル内の文字列を1文字ずつチェック
                     Else
                         'セルの文字数を取得
-                        SubProgress(3, Len(value), 0, "")
+                        SubProgress(PB_CELL, Len(value), 0, "")
 
                         For pos = 1 To Len(value)
                             characters = ichi.Characters(Start:=pos, Length:=1)
@@ -467,7 +467,7 @@ Partial Public Class FontCheck
 
                             End If
 
-                            SubProgress(3, Len(value), pos, "")
+                            SubProgress(PB_CELL, Len(value), pos, "")
                         Next
                     End If
                 End If
@@ -481,7 +481,7 @@ Partial Public Class FontCheck
             Next
             ' The progress total uses the row count of the current column only. For example,
             ' endCol 10 with row 50 at j 3 reports 150 of 500.
-            SubProgress(2, endCol * row, j * row, "")
+            SubProgress(PB_SHEET, endCol * row, j * row, "")
 
             ' A second check after each column catches a cancel raised during the progress update.
             If m_bw.CancellationPending Then

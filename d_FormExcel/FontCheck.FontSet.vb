@@ -94,7 +94,7 @@ Partial Public Class FontCheck : Implements IDisposable
 
                     End If
                     'プログレス・メッセージ処理
-                    SubProgress(3, Len(strText), intCnt, "")
+                    SubProgress(PB_CELL, Len(strText), intCnt, "")
                 End If
             Next
         Catch ex As Exception

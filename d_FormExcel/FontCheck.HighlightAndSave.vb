@@ -28,7 +28,7 @@ Partial Public Class FontCheck : Implements IDisposable
         Try
 
             '累積数の印字
-            If 1 = lngSyori Then
+            If SYORI_STOP = lngSyori Then
                 strMsg = MSG_FONTCHK_ALL_CANCEL
             Else  ' 2 = Syori
                 strMsg = MSG_FONTCHK_ALL_FIN
@@ -268,11 +268,11 @@ Partial Public Class FontCheck : Implements IDisposable
             ' intKbn reports nothing. ReportProgress throws if the worker was not set to report
             ' progress.
             Select Case intKbn
-                Case 1
+                Case PB_BOOK
                     m_bw.ReportProgress(intValue, "B:" & CStr(intMax))
-                Case 2
+                Case PB_SHEET
                     m_bw.ReportProgress(intValue, "S:" & CStr(intMax) & ":" & strLabel)
-                Case 3
+                Case PB_CELL
                     m_bw.ReportProgress(intValue, "C:" & CStr(intMax))
             End Select
         Catch ex As Exception
