@@ -132,7 +132,7 @@ Partial Public Class FontCheck
         result = FontCheckDBCollation(objItem)
         If result = ERR_NORMAL Then Return True
         ' 単体チェックは違反を表示して続行を確認し、一括チェックはハイライトする
-        If m_Check = 1 Then Return FontErrDisplay(4, result, objItem, Nothing, 0, nCode)
+        If m_Check = UNI_CHECK Then Return FontErrDisplay(4, result, objItem, Nothing, 0, nCode)
         Call SetHighlight(result, objItem)
         Return True
     End Function

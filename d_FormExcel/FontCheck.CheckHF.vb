@@ -136,7 +136,7 @@ Partial Public Class FontCheck
                     If checkErr = ERR_NORMAL Then
                         GoTo NextRec
 
-                    ElseIf m_Check = 1 Then
+                    ElseIf m_Check = UNI_CHECK Then
 
                         If FontErrDisplayHF(checkErr, strHFname, strHF, BaseName, BaseSize) Then
                             'OK
@@ -346,7 +346,7 @@ Partial Public Class FontCheck
                             '正常
                             If checkErr = ERR_NORMAL Then
                                 Continue For
-                            ElseIf m_Check = 1 Then
+                            ElseIf m_Check = UNI_CHECK Then
                                 If FontErrDisplayHF(checkErr, strHFname, gethfname, FontName(idx), FontSize(idx)) Then
                                     'OK
                                     Continue For
@@ -375,7 +375,7 @@ Partial Public Class FontCheck
                             '正常
                             If checkErr = ERR_NORMAL Then
                                 Continue For
-                            ElseIf m_Check = 1 Then
+                            ElseIf m_Check = UNI_CHECK Then
                                 If FontErrDisplayHF(checkErr, strHFname, HFFontName(idx), FontName(idx), FontSize(idx)) Then
                                     'OK
                                     Continue For

@@ -353,7 +353,7 @@ Partial Public Class FontCheck : Implements IDisposable
                 ' Up to 256 names are tried, and the first that does not exist wins. Str adds a
                 ' leading space for positive numbers, so the second name reads "... ( 2) ～
                 ' Book1.xlsx".
-                For lngPathNo = 1 To 256
+                For lngPathNo = 1 To COPYFILE_MAX
                     If 1 = lngPathNo Then
                         strFilename = COPYFILE_NAMEHEADER & CheckSheet & m_FormName & " ～ " & strSaveFileName
                     Else
@@ -364,14 +364,14 @@ Partial Public Class FontCheck : Implements IDisposable
                     If "" = Dir(strSaveFullName) Then Exit For
                 Next
                 ' The loop counter reaches only 257 when all 256 names already exist.
-                If 256 < lngPathNo Then
+                If COPYFILE_MAX < lngPathNo Then
 
                     MsgBox(MSG_RESULT_SAVEAS_FILEMAX_CONFIRM, MsgBoxStyle.Information, MSG_TITLE)
                     Exit Function
                 Else
                     ' The user may change the name in the dialog. That name is not tested for an
                     ' existing file here.
-                    Dim strfpath As String = m_oUtility.ShowFileDialog(strFilename, System.IO.Path.GetDirectoryName(strSaveFullName), DLG_EXTENSION_FILTER, DLG_TITLE_NAME, 1)
+                    Dim strfpath As String = m_oUtility.ShowFileDialog(strFilename, System.IO.Path.GetDirectoryName(strSaveFullName), DLG_EXTENSION_FILTER, DLG_TITLE_NAME, welsaVan.Utility.DIALOG_SAVEAS)
                     If "" = strfpath Then
                         bReturn = False
                     Else
@@ -424,7 +424,7 @@ Partial Public Class FontCheck : Implements IDisposable
 
                     ' When m_Check is 1, each violation goes to FontErrDisplay instead of being
                     ' highlighted, and a False result ends the whole scan.
-                    If m_Check = 1 Then
+                    If m_Check = UNI_CHECK Then
                         str4Check = ""
                         If Not FontErrDisplay(3, result, ch, Nothing, i, nCode) Then
                             bRet = False
@@ -465,7 +465,7 @@ Partial Public Class FontCheck : Implements IDisposable
                 End If
                 If result <> ERR_NORMAL Then
 
-                    If m_Check = 1 Then
+                    If m_Check = UNI_CHECK Then
                         str4Check = ""
                         If Not FontErrDisplay(3, result, ch, Nothing, i, nCode) Then
                             bRet = False
