@@ -58,7 +58,7 @@ Imports welsaVan
     Const EXE_NUM_PROPERTY As Integer = 8
     Const EXE_NUM_PAGE_CHECK2 As Integer = 9
     '
-    Private m_Execute As Integer = 0                    '   実行種別
+    Private m_Execute As Integer = EXE_NUM_IDLE         '   実行種別
     ''' <summary>
     ''' Used as a menu lock. ribbon_onAction starts a new action only while this is EXE_NUM_IDLE.
     ''' </summary>
@@ -254,10 +254,10 @@ Imports welsaVan
             End Select
 
             ' メニューロックの解除
-            If (_Execute <> 0) Then
+            If (_Execute <> EXE_NUM_IDLE) Then
                 ' Releases the lock after a normal finish. Finally repeats this so an exception
                 ' also releases it.
-                _Execute = 0
+                _Execute = EXE_NUM_IDLE
             End If
 
         Catch ex As Exception
@@ -265,8 +265,8 @@ Imports welsaVan
             Throw ex
         Finally
             ' メニューロックの解除
-            If (_Execute <> 0) Then
-                _Execute = 0
+            If (_Execute <> EXE_NUM_IDLE) Then
+                _Execute = EXE_NUM_IDLE
             End If
         End Try
     End Sub
