@@ -71,7 +71,7 @@ Partial Public Class FontCheck : Implements IDisposable
                             ' next line.
                             If 0 = i Mod 3 Then strMsg = strMsg & vbCrLf & " " & vbTab & ChrW(12288) & " "
                         End If
-                        strMsg = strMsg & CStr(m_strHeadErrorIchi(i))
+                        strMsg = strMsg & m_strHeadErrorIchi(i)
                     Next i
 
                     strMsg = strMsg & vbCrLf & " 箇所" & vbTab & "： "
@@ -81,7 +81,7 @@ Partial Public Class FontCheck : Implements IDisposable
                             strMsg = strMsg & "， "
                             If 0 = j Mod 3 Then strMsg = strMsg & vbCrLf & ChrW(12288)
                         End If
-                        strMsg = strMsg & CStr(m_strHeadErrorName(j))
+                        strMsg = strMsg & m_strHeadErrorName(j)
                     Next j
                 Else
                     strMsg = strMsg & vbCrLf & "ヘッダー・フッターの違反はありませんでした。"

@@ -38,7 +38,7 @@ Public Class FontchkExcel : Implements IDisposable
     ''' Bound to the workbook that is active when this object is created; activating another
     ''' workbook later does not change it.
     ''' </summary>
-    Private WithEvents m_thisbook As Excel.Workbook = CType(Globals.ThisAddIn.Application, Excel._Application).ActiveWorkbook
+    Private WithEvents m_thisbook As Excel.Workbook = Globals.ThisAddIn.Application.ActiveWorkbook
     Private FontCheckC As New FontCheck(ALL_CHECK)
     Public Property FontForm As New FontchkForm
     Private Property m_yesno As DialogResult
