@@ -16,7 +16,6 @@ Partial Public Class FontCheck
     Private Function checkHF(ByVal strHF As Object, ByVal strHFname As String, ByRef Dic As Dictionary(Of String, String)) As Boolean
         Dim checkErr As Integer = 0
         Dim flg As Boolean = True
-        Dim sts As Boolean = True
         '空はチェックしない
         If strHF = "" Then
             ' An empty header or footer passes without being checked.

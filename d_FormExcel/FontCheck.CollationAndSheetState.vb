@@ -26,10 +26,8 @@ Partial Public Class FontCheck
         Dim blnRet As Boolean = False
 
         Try
-            Dim target As Integer
 
             Dim xlParentSheet As Object = xlSheet.PageSetup
-            target = 0
 
             ' In mode 2, each section is passed with the other two sections of the same header or
             ' footer row. Otherwise the sections are checked in order, and the first False stops

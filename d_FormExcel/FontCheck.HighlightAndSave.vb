@@ -404,8 +404,6 @@ Partial Public Class FontCheck : Implements IDisposable
         Dim bRet As Boolean = True
         Dim i As Integer
         Dim ch As Object
-        Dim str4Check As String = ""
-        Dim strHFName As String = String.Empty
         Dim result As Integer
         ch = Nothing
         result = ERR_NORMAL
@@ -425,7 +423,6 @@ Partial Public Class FontCheck : Implements IDisposable
                     ' When m_Check is 1, each violation goes to FontErrDisplay instead of being
                     ' highlighted, and a False result ends the whole scan.
                     If m_Check = UNI_CHECK Then
-                        str4Check = ""
                         If Not FontErrDisplay(3, result, ch, Nothing, i, nCode) Then
                             bRet = False
                             ' Leaving from inside the Try still runs Finally, which returns False.
@@ -448,8 +445,6 @@ Partial Public Class FontCheck : Implements IDisposable
         Dim bRet As Boolean = True
         Dim i As Integer
         Dim ch As Object
-        Dim str4Check As String = ""
-        Dim strHFName As String = String.Empty
         Dim result As Integer
         ch = Nothing
         result = ERR_NORMAL
@@ -466,7 +461,6 @@ Partial Public Class FontCheck : Implements IDisposable
                 If result <> ERR_NORMAL Then
 
                     If m_Check = UNI_CHECK Then
-                        str4Check = ""
                         If Not FontErrDisplay(3, result, ch, Nothing, i, nCode) Then
                             bRet = False
                             Exit Function

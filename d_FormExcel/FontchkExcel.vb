@@ -184,7 +184,6 @@ FONT_CHK_X:
 
 #Region "initGrid"
     Public Sub initGridFont()
-        Dim column As DataGridViewColumn = Nothing
         Dim columnCheck As New DataGridViewCheckBoxColumn
 
         Try

@@ -119,7 +119,6 @@ Public Class PagechkExcel
         Dim sheet As Object = Nothing
 
         Dim sheetCount As Integer = 0
-        Dim rowCount As Integer = 0
         Dim col As Object
 
         Try
@@ -249,8 +248,6 @@ Public Class PagechkExcel
     '*******************************************************************************
     Private Sub initGridPage()
 
-        Dim col As DataGridViewColumn = Nothing
-        Dim chkcol As New DataGridViewCheckBoxColumn()
         Try
             ' Column indexes 0 to 8 here must match the Cells(0) to Cells(8) written in
             ' PagechkExcelControl.
