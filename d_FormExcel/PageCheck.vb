@@ -340,13 +340,13 @@ Public Class PageCheck
         Dim ret As Boolean = False
 
         Dim paperSizes As System.Collections.Specialized.NameValueCollection
-        Dim DB_Size As String
-        Dim DB_Oriented As String
+        Dim paperSizeName As String
+        Dim orientationText As String
 
         Dim msgval As String
         msgval = String.Empty
-        DB_Size = String.Empty
-        DB_Oriented = String.Empty
+        paperSizeName = String.Empty
+        orientationText = String.Empty
 
         Try
 
@@ -358,24 +358,24 @@ Public Class PageCheck
             ' matches, the name is left blank.
             For i = 0 To paperSizes.Count - 1
                 If xlSheet.PageSetup.PaperSize = paperSizes.Get(i) Then
-                    DB_Size = paperSizes.GetKey(i)
+                    paperSizeName = paperSizes.GetKey(i)
                     Exit For
                 End If
             Next
             paperSizes = Nothing
             '印刷の向き
             If pageSetupInfo.Orientation = Microsoft.Office.Interop.Excel.XlPageOrientation.xlLandscape Then
-                DB_Oriented = MSG_PAGECHK_DIRECTION_HORIZONTAL
+                orientationText = MSG_PAGECHK_DIRECTION_HORIZONTAL
             Else
-                DB_Oriented = MSG_PAGECHK_DIRECTION_VERTICAL
+                orientationText = MSG_PAGECHK_DIRECTION_VERTICAL
             End If
 
             pageSetupInfo = Nothing
 
             msgval = MSG_PAGECHK_ERR_EXISTS & vbCrLf & vbCrLf
 
-            msgval = msgval & MSG_PAGECHK_PAPERSIZE & vbTab & "：" & DB_Size & vbCrLf
-            msgval = msgval & MSG_PAGECHK_DIRECTION & vbTab & "：" & DB_Oriented & vbCrLf
+            msgval = msgval & MSG_PAGECHK_PAPERSIZE & vbTab & "：" & paperSizeName & vbCrLf
+            msgval = msgval & MSG_PAGECHK_DIRECTION & vbTab & "：" & orientationText & vbCrLf
             msgval = msgval & MSG_PAGECHK_MARGIN_T & vbTab & "：" & m_Margin._Top & MSG_PAGECHK_UNIT & vbCrLf
             msgval = msgval & MSG_PAGECHK_MARGIN_B & vbTab & "：" & m_Margin._Bottom & MSG_PAGECHK_UNIT & vbCrLf
             msgval = msgval & MSG_PAGECHK_MARGIN_L & vbTab & "：" & m_Margin._Left & MSG_PAGECHK_UNIT & vbCrLf
