@@ -363,7 +363,6 @@ Partial Public Class FontCheck
     Private Function FontCheckBatchAtSheet(ByVal xlSheet As Microsoft.Office.Interop.Excel.Worksheet, _
                                            ByRef DIC As Dictionary(Of String, String)) As Boolean
 
-        FontCheckBatchAtSheet = False
         ' The result starts as True. Only the cancellation checks below change it.
         FontCheckBatchAtSheet = True
 
