@@ -11,7 +11,7 @@ Public Class FontchkExcel : Implements IDisposable
         vbNewLine & _
         "処理が終了するまでしばらくお待ちください。"
     '== 定数 ==
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
     ''' <summary>
     ''' Matches nResult 1, with which FontSet collects names; ALL_CHECK 2 selects colouring instead.
     ''' </summary>
@@ -38,7 +38,7 @@ Public Class FontchkExcel : Implements IDisposable
     ''' Bound to the workbook that is active when this object is created; activating another
     ''' workbook later does not change it.
     ''' </summary>
-    Private WithEvents m_thisbook As Excel.Workbook = CType(Globals.ThisAddIn.Application, Excel._Application).ActiveWorkbook
+    Private WithEvents m_thisbook As Excel.Workbook = Globals.ThisAddIn.Application.ActiveWorkbook
     Private FontCheckC As New FontCheck(ALL_CHECK)
     Public Property FontForm As New FontchkForm
     Private Property m_yesno As DialogResult
@@ -88,7 +88,7 @@ Public Class FontchkExcel : Implements IDisposable
                 For i = 0 To Math.Min(Ribbon.DGridCount, 100) - 1
                     With FontForm.DataGridView1
                         hindex = .Rows.Add()
-                        .Rows(hindex).Cells(0).Value = Ribbon.ChecBox(i)
+                        .Rows(hindex).Cells(0).Value = Ribbon.CheckBox(i)
                         .Rows(hindex).Cells(1).Value = Ribbon.Fontnametbl(i)
                         .Rows(hindex).Cells(2).Style.BackColor = Ribbon.Colortbl(i)
                         .Rows(hindex).Cells(2).Style.SelectionBackColor = Ribbon.Colortbl(i)
@@ -121,7 +121,7 @@ FONT_CHK_X:
         'フォーム情報保存（FontSet・FontSetHF が参照する）
         Ribbon.DGridCount = Math.Min(FontForm.DataGridView1.Rows.Count, 100)
         For j As Integer = 0 To Ribbon.DGridCount - 1
-            Ribbon.ChecBox(j) = FontForm.DataGridView1.Rows(j).Cells(0).Value
+            Ribbon.CheckBox(j) = FontForm.DataGridView1.Rows(j).Cells(0).Value
             Ribbon.Fontnametbl(j) = FontForm.DataGridView1.Rows(j).Cells(1).Value
             Ribbon.Colortbl(j) = FontForm.DataGridView1.Rows(j).Cells(2).Style.BackColor
             Ribbon.ColorNotbl(j) = FontForm.DataGridView1.Rows(j).Cells(3).Value
@@ -184,7 +184,6 @@ FONT_CHK_X:
 
 #Region "initGrid"
     Public Sub initGridFont()
-        Dim column As DataGridViewColumn = Nothing
         Dim columnCheck As New DataGridViewCheckBoxColumn
 
         Try
@@ -236,8 +235,8 @@ FONT_CHK_X:
         ''フォント名読み取り専用
         FontForm.DataGridView1.Columns(1).ReadOnly = True
         FontForm.DataGridView1.Columns(2).ReadOnly = True
-        ' ERR_NOMAL is used as the alpha value, so the selection is blue at 100 of 255 opacity.
-        FontForm.DataGridView1.Columns(2).DefaultCellStyle.SelectionBackColor = Color.FromArgb(ERR_NOMAL, Color.Blue)
+        ' ERR_NORMAL is used as the alpha value, so the selection is blue at 100 of 255 opacity.
+        FontForm.DataGridView1.Columns(2).DefaultCellStyle.SelectionBackColor = Color.FromArgb(ERR_NORMAL, Color.Blue)
 
     End Sub
 

@@ -31,7 +31,7 @@ Public Class PageCheck
     Private Const MSG_TITLE As String = "ページ設定チェック"
 
     'エラーレベル定義
-    Private Const ERR_NOMAL As Integer = 100
+    Private Const ERR_NORMAL As Integer = 100
     Private Const ERR_PAGE As Integer = 300
 
     Private Const MSG_PAGECHK_FIN As String = "最終シートまで検索しました。"               'ページ設定チェック
@@ -43,12 +43,12 @@ Public Class PageCheck
 
     Private Const MSG_PAGECHK_PAPERSIZE As String = "用紙サイズ　"                          ''エラーメッセージ出力用
     Private Const MSG_PAGECHK_DIRECTION As String = "印刷の向き　"                          ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_T As String = "上マージン　"                            ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_B As String = "下マージン　"                            ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_R As String = "右マージン　"                            ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_L As String = "左マージン　"                            ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_H As String = "ﾍｯﾀﾞﾏｰｼﾞﾝ　 "                        ''エラーメッセージ出力用
-    Private Const MSG_PAGECHK_MRGIN_F As String = "ﾌｯﾀﾏｰｼﾞﾝ　 "                          ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_T As String = "上マージン　"                            ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_B As String = "下マージン　"                            ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_R As String = "右マージン　"                            ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_L As String = "左マージン　"                            ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_H As String = "ﾍｯﾀﾞﾏｰｼﾞﾝ　 "                        ''エラーメッセージ出力用
+    Private Const MSG_PAGECHK_MARGIN_F As String = "ﾌｯﾀﾏｰｼﾞﾝ　 "                          ''エラーメッセージ出力用
     Private Const MSG_PAGECHK_DIRECTION_HORIZONTAL As String = "横"                        ''エラーメッセージ出力用
     Private Const MSG_PAGECHK_DIRECTION_VERTICAL As String = "縦"                          ''エラーメッセージ出力用
     Private Const MSG_PAGECHK_UNIT As String = " cm"
@@ -102,11 +102,11 @@ Public Class PageCheck
 #Region "チェック処理"
 
     ''' <summary>
-    ''' Returns ERR_NOMAL (100) when the run stops early, otherwise the result of the last sheet
+    ''' Returns ERR_NORMAL (100) when the run stops early, otherwise the result of the last sheet
     ''' checked. ERR_PAGE (300) means that sheet matched no allowed page setting.
     ''' </summary>
     Public Function PageCheckControl() As Integer
-        Dim code As Integer = ERR_NOMAL
+        Dim code As Integer = ERR_NORMAL
 
         Dim defaultPaperSizeType As Integer = 1
 
@@ -116,7 +116,7 @@ Public Class PageCheck
             If IsNothing(m_thisbook) Then
                 'ファイル選択なし
                 MsgBox(MSG_ERR_FILE_NOTHING, MsgBoxStyle.Information, MSG_TITLE)
-                ' Exit Function still runs Finally, so the return value is ERR_NOMAL.
+                ' Exit Function still runs Finally, so the return value is ERR_NORMAL.
                 Exit Function
             End If
 
@@ -163,7 +163,7 @@ Public Class PageCheck
     ''' </summary>
     Private Function Check() As Integer
 
-        Dim ret As Integer = 0
+        Dim sheetIndex As Integer = 0
         Dim PrintFlg As Boolean = False
 
         Dim sheets As Microsoft.Office.Interop.Excel.Sheets = Nothing
@@ -172,7 +172,7 @@ Public Class PageCheck
         Dim sheetCount As Integer = 0
         Dim StartIndex As Integer = 0
 
-        Dim code As Integer = ERR_NOMAL
+        Dim code As Integer = ERR_NORMAL
 
         Try
             Dim protectAnswer As Long
@@ -185,9 +185,9 @@ Public Class PageCheck
             StartIndex = m_thisbook.ActiveSheet.Index
 
             'シート数分処理を行う
-            For ret = StartIndex To sheetCount
+            For sheetIndex = StartIndex To sheetCount
                 ' Sheet indexes here are 1-based.
-                sheet = sheets(ret)
+                sheet = sheets(sheetIndex)
 
                 '処理対象判定
                 'シート保護されている場合
@@ -242,7 +242,7 @@ Public Class PageCheck
                     ' its error message is shown.
                     sheet.Select()
                     code = CheckDBCollation(sheet.PageSetup)
-                    If ERR_NOMAL <> code Then
+                    If ERR_NORMAL <> code Then
                         ' A No answer in the message stops the scan.
                         If False = ErrDisplay(sheet) Then
                             Exit For
@@ -252,7 +252,7 @@ Public Class PageCheck
 
                 ' Reaching the last sheet always asks whether to continue from the first
                 ' sheet.
-                If sheetCount = ret Then
+                If sheetCount = sheetIndex Then
                     '最終シートの場合、先頭シートから処理継続の確認
                     m_yesno = MsgBox(MSG_PAGECHK_FIN & vbCr & MSG_PAGECHK_ERR_CONFIRM_GOTO_TOP, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)
                     If MsgBoxResult.No = m_yesno Then
@@ -261,7 +261,7 @@ Public Class PageCheck
                         ' Setting the index to 0 restarts at sheet 1, because Next adds 1
                         ' before the next pass. The loop therefore ends only through a No
                         ' answer or a No from ErrDisplay.
-                        ret = 0
+                        sheetIndex = 0
                     End If
                 End If
             Next
@@ -275,13 +275,13 @@ Public Class PageCheck
 
     ''' <summary>
     ''' Converts the sheet's margins to cm in m_Margin and compares them with each allowed row.
-    ''' Returns ERR_NOMAL on the first match, otherwise ERR_PAGE.
+    ''' Returns ERR_NORMAL on the first match, otherwise ERR_PAGE.
     ''' </summary>
     Public Function CheckDBCollation(ByVal pageSetupInfo As _
                     Microsoft.Office.Interop.Excel.PageSetup) As Integer
         Dim xlPaperSize As Integer = -1
         Dim xlOriented As Integer = -1
-        Dim code As Integer = ERR_NOMAL
+        Dim code As Integer = ERR_NORMAL
 
         Try
             ' A new object is made for each sheet. ErrDisplay reads these values afterwards,
@@ -318,7 +318,7 @@ Public Class PageCheck
                    And Size_Match(m_PagedataSet.Tables(0).Rows(i).Item("RightMargin"), m_Margin._Right) _
                    And Size_Match(m_PagedataSet.Tables(0).Rows(i).Item("HeaderMargin"), m_Margin._Header) _
                    And Size_Match(m_PagedataSet.Tables(0).Rows(i).Item("FooterMargin"), m_Margin._Footer) Then
-                    code = ERR_NOMAL
+                    code = ERR_NORMAL
                     Return code
                 End If
             Next
@@ -339,49 +339,49 @@ Public Class PageCheck
 
         Dim ret As Boolean = False
 
-        Dim tmpmachine As System.Collections.Specialized.NameValueCollection
-        Dim DB_Size As String
-        Dim DB_Oriented As String
+        Dim paperSizes As System.Collections.Specialized.NameValueCollection
+        Dim paperSizeName As String
+        Dim orientationText As String
 
         Dim msgval As String
         msgval = String.Empty
-        DB_Size = String.Empty
-        DB_Oriented = String.Empty
+        paperSizeName = String.Empty
+        orientationText = String.Empty
 
         Try
 
             Dim pageSetupInfo As Object = xlSheet.PageSetup
             '用紙サイズ
-            tmpmachine = m_oUtility._PaperSize
+            paperSizes = m_oUtility._PaperSize
             Dim i As Integer
             ' The paper size name is the key whose value equals the sheet's size. When no key
             ' matches, the name is left blank.
-            For i = 0 To tmpmachine.Count - 1
-                If xlSheet.PageSetup.PaperSize = tmpmachine.Get(i) Then
-                    DB_Size = tmpmachine.GetKey(i)
+            For i = 0 To paperSizes.Count - 1
+                If xlSheet.PageSetup.PaperSize = paperSizes.Get(i) Then
+                    paperSizeName = paperSizes.GetKey(i)
                     Exit For
                 End If
             Next
-            tmpmachine = Nothing
+            paperSizes = Nothing
             '印刷の向き
             If pageSetupInfo.Orientation = Microsoft.Office.Interop.Excel.XlPageOrientation.xlLandscape Then
-                DB_Oriented = MSG_PAGECHK_DIRECTION_HORIZONTAL
+                orientationText = MSG_PAGECHK_DIRECTION_HORIZONTAL
             Else
-                DB_Oriented = MSG_PAGECHK_DIRECTION_VERTICAL
+                orientationText = MSG_PAGECHK_DIRECTION_VERTICAL
             End If
 
             pageSetupInfo = Nothing
 
             msgval = MSG_PAGECHK_ERR_EXISTS & vbCrLf & vbCrLf
 
-            msgval = msgval & MSG_PAGECHK_PAPERSIZE & vbTab & "：" & DB_Size & vbCrLf
-            msgval = msgval & MSG_PAGECHK_DIRECTION & vbTab & "：" & DB_Oriented & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_T & vbTab & "：" & m_Margin._Top & MSG_PAGECHK_UNIT & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_B & vbTab & "：" & m_Margin._Bottom & MSG_PAGECHK_UNIT & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_L & vbTab & "：" & m_Margin._Left & MSG_PAGECHK_UNIT & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_R & vbTab & "：" & m_Margin._Right & MSG_PAGECHK_UNIT & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_H & vbTab & "：" & m_Margin._Header & MSG_PAGECHK_UNIT & vbCrLf
-            msgval = msgval & MSG_PAGECHK_MRGIN_F & vbTab & "：" & m_Margin._Footer & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_PAPERSIZE & vbTab & "：" & paperSizeName & vbCrLf
+            msgval = msgval & MSG_PAGECHK_DIRECTION & vbTab & "：" & orientationText & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_T & vbTab & "：" & m_Margin._Top & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_B & vbTab & "：" & m_Margin._Bottom & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_L & vbTab & "：" & m_Margin._Left & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_R & vbTab & "：" & m_Margin._Right & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_H & vbTab & "：" & m_Margin._Header & MSG_PAGECHK_UNIT & vbCrLf
+            msgval = msgval & MSG_PAGECHK_MARGIN_F & vbTab & "：" & m_Margin._Footer & MSG_PAGECHK_UNIT & vbCrLf
 
             msgval = msgval & vbCrLf & MSG_PAGECHK_ERR_CONFIRM_GOTO_NEXT
             m_yesno = MsgBox(msgval, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)

@@ -36,7 +36,7 @@ Imports welsaVan
     ''' to 100. They are Shared, so all instances use one copy.
     ''' </summary>
     Public Shared DGridCount As Integer                     '   データグリッドのカウンタ
-    Public Shared ChecBox(100) As Boolean                   '   データグリッドへのチェック情報
+    Public Shared CheckBox(100) As Boolean                   '   データグリッドへのチェック情報
     Public Shared Fontnametbl(100) As String                '   フォント名
     Public Shared Colortbl(100) As System.Drawing.Color     '   フォント色
     Public Shared ColorNotbl(100) As Integer                '   色情報
@@ -58,7 +58,7 @@ Imports welsaVan
     Const EXE_NUM_PROPERTY As Integer = 8
     Const EXE_NUM_PAGE_CHECK2 As Integer = 9
     '
-    Private m_Execute As Integer = 0                    '   実行種別
+    Private m_Execute As Integer = EXE_NUM_IDLE         '   実行種別
     ''' <summary>
     ''' Used as a menu lock. ribbon_onAction starts a new action only while this is EXE_NUM_IDLE.
     ''' </summary>
@@ -102,7 +102,7 @@ Imports welsaVan
     Public Sub Ribbon_Load(ByVal ribbonUI As Microsoft.Office.Core.IRibbonUI)
         Me.m_ribbon = ribbonUI
 
-        ' The loop stops at 99, so index 100 of each table and all of ChecBox keep their values.
+        ' The loop stops at 99, so index 100 of each table and all of CheckBox keep their values.
         Dim i As Integer                                                    '   ループカウンタ
 
         '   データグリッドのカウンタを初期化
@@ -254,10 +254,10 @@ Imports welsaVan
             End Select
 
             ' メニューロックの解除
-            If (_Execute <> 0) Then
+            If (_Execute <> EXE_NUM_IDLE) Then
                 ' Releases the lock after a normal finish. Finally repeats this so an exception
                 ' also releases it.
-                _Execute = 0
+                _Execute = EXE_NUM_IDLE
             End If
 
         Catch ex As Exception
@@ -265,8 +265,8 @@ Imports welsaVan
             Throw ex
         Finally
             ' メニューロックの解除
-            If (_Execute <> 0) Then
-                _Execute = 0
+            If (_Execute <> EXE_NUM_IDLE) Then
+                _Execute = EXE_NUM_IDLE
             End If
         End Try
     End Sub

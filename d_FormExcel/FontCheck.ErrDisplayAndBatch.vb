@@ -69,7 +69,7 @@ Partial Public Class FontCheck
             End If
 
             'グラフグループ問わず、エラータイトル設定。
-            stMsg = "使用不可の文字が含まれています。" & vbCrLf
+            stMsg = MSG_FONTCHK_ERR_FONT_EXISTS & vbCrLf
             ' getChartType returns an empty string for unknown codes, and then no type line is
             ' shown.
             If strChartType <> "" Then
@@ -122,29 +122,29 @@ Partial Public Class FontCheck
         Dim strRet As String = String.Empty
 
         Select Case nCode
-            Case 9                                                                      'グラフタイトル
+            Case EXCEL_ITEM_GRAPH_TITLE                                                 'グラフタイトル
                 strRet = CHART_GRAPH_TITLE
-            Case 10                                                                     'グラフX軸タイトル
+            Case EXCEL_ITEM_GRAPH_XLABEL                                                'グラフX軸タイトル
                 strRet = CHART_GRAPH_XLABEL
-            Case 11                                                                     '〃
+            Case EXCEL_ITEM_GRAPH_YLABEL                                                '〃
                 strRet = CHART_GRAPH_YLABEL
-            Case 12                                                                     '〃
+            Case EXCEL_ITEM_GRAPH_ZLABEL                                                '〃
                 strRet = CHART_GRAPH_ZLABEL
-            Case 5                                                                      'グラフX軸
+            Case EXCEL_ITEM_GRAPH_CATEGORY                                              'グラフX軸
                 strRet = CHART_GRAPH_CATEGORY
-            Case 6                                                                      '〃
+            Case EXCEL_ITEM_GRAPH_VALUE                                                 '〃
                 strRet = CHART_GRAPH_VALUE
-            Case 7                                                                      '〃
+            Case EXCEL_ITEM_GRAPH_SERIESAXIS                                            '〃
                 strRet = CHART_GRAPH_SERIESAXIS
-            Case 8                                                                      '〃
+            Case EXCEL_ITEM_GRAPH_LEGEND                                                '〃
                 strRet = CHART_GRAPH_LEGEND
-            Case 2                                                                      'テキストボックス
+            Case EXCEL_ITEM_TEXTBOX                                                     'テキストボックス
                 strRet = CHART_TEXTBOX
-            Case 13                                                                     'コメント
+            Case EXCEL_ITEM_COMMENT                                                     'コメント
                 strRet = CHART_COMMENT
-            Case 3                                                                      'ワードアート
+            Case EXCEL_ITEM_WORDART                                                     'ワードアート
                 strRet = CHART_WORDART
-            Case 14
+            Case EXCEL_ITEM_GRAPH_TEXTBOX
                 strRet = "グラフ・テキストボックス"
             Case Else
                 strRet = ""
@@ -157,7 +157,7 @@ Partial Public Class FontCheck
     ''' フォントチェックを一括で行なう
     ''' </summary>
     Private Function FontCheckAll() As Integer
-        Dim Ret As Integer = ERR_NOMAL             'エラー
+        Dim Ret As Integer = ERR_NORMAL             'エラー
         Dim frm As welsaVan.ProgressDialog = Nothing
 
         Try
@@ -170,7 +170,7 @@ Partial Public Class FontCheck
             If False = SaveDocument(1) Then Exit Function
             '-------------------------------------------------------------------------
             m_yesno = MsgBox(MSG_FONTCHK_ALL_CONFIRM, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)
-            ' On "No" the function exits early, and the Finally block still returns ERR_NOMAL.
+            ' On "No" the function exits early, and the Finally block still returns ERR_NORMAL.
             If m_yesno = MsgBoxResult.No Then
                 Exit Function         'Cancelが選択されたとき
             End If
@@ -190,11 +190,11 @@ Partial Public Class FontCheck
             Select Case frm.ShowDialog
                 Case DialogResult.OK                'cancel = false ⇒ OK
                     ' Success
-                    FontErrAllDisplay(2)
+                    FontErrAllDisplay(SYORI_END)
 
                 Case DialogResult.Cancel            'cancel = true   ⇒ キャンセル
                     ' キャンセル、エラー時
-                    FontErrAllDisplay(1)
+                    FontErrAllDisplay(SYORI_STOP)
 
                 Case DialogResult.Abort
 
@@ -244,7 +244,7 @@ Partial Public Class FontCheck
         ReDim m_strFontErrorName(0)            'フォントエラー内容配列
         ReDim m_strHeadErrorName(0)            '表題エラー内容配列
         ReDim m_strHeadErrorIchi(0)            '表題エラー箇所配列
-        Dim Ret As Integer = ERR_NOMAL             'エラー
+        Dim Ret As Integer = ERR_NORMAL             'エラー
         Dim i As Integer = 0                   'カウンター
         Dim xlSheets As Microsoft.Office.Interop.Excel.Sheets = Nothing              'シートオブジェクト
         Dim xlSheet As Object = Nothing               'シートオブジェクト
@@ -269,7 +269,7 @@ Partial Public Class FontCheck
                 xlSheet.Activate()
 
                 '進捗状況を表示
-                SubProgress(1, shtCntMax, i, "")
+                SubProgress(PB_BOOK, shtCntMax, i, "")
                 ' Cancellation is checked after each progress update, before the sheet is touched.
                 If m_bw.CancellationPending Then
                     e.Cancel = True
@@ -291,7 +291,7 @@ Partial Public Class FontCheck
                     '非表示になってないかチェック
                     If IsVisible(xlSheet) Then
                         '対象シートを表示
-                        SubProgress(2, 0, 0, "")
+                        SubProgress(PB_SHEET, 0, 0, "")
                         xlSheet.Select()
 
                         ' Only worksheets get the cell-by-cell check. Every other sheet type goes
@@ -343,7 +343,7 @@ Partial Public Class FontCheck
                     End If
 
                     '進捗状況を表示
-                    SubProgress(2, 0, 0, "")
+                    SubProgress(PB_SHEET, 0, 0, "")
                 End If
 
             Next
@@ -352,7 +352,7 @@ Partial Public Class FontCheck
             Throw ex
         Finally
 
-            ' Ret is never changed, so ERR_NOMAL is always returned. Stopping is signalled only
+            ' Ret is never changed, so ERR_NORMAL is always returned. Stopping is signalled only
             ' through e.Cancel.
             FontCheckBatch = Ret              '終了（エラー時）
 
@@ -363,7 +363,6 @@ Partial Public Class FontCheck
     Private Function FontCheckBatchAtSheet(ByVal xlSheet As Microsoft.Office.Interop.Excel.Worksheet, _
                                            ByRef DIC As Dictionary(Of String, String)) As Boolean
 
-        FontCheckBatchAtSheet = False
         ' The result starts as True. Only the cancellation checks below change it.
         FontCheckBatchAtSheet = True
 
@@ -426,10 +425,10 @@ Partial Public Class FontCheck
                             Case 0  ' チェック可否
                                 ' ◆正規表現チェック
 
-                                Ret = ERR_NOMAL
+                                Ret = ERR_NORMAL
                                 Ret = FontCheckDBCollation(ichi)
 
-                                If Ret <> ERR_NOMAL Then
+                                If Ret <> ERR_NORMAL Then
                                     SetHighlight(Ret, ichi, "", "")
                                 End If
 
@@ -438,12 +437,12 @@ Partial Public Class FontCheck
                         End Select
 
                         ' A whole-cell check counts as finished at once, so 10 of 10 is reported.
-                        SubProgress(3, 10, 10, "")
+                        SubProgress(PB_CELL, 10, 10, "")
 
                         ' ◆セル内の文字列を1文字ずつチェック
                     Else
                         'セルの文字数を取得
-                        SubProgress(3, Len(value), 0, "")
+                        SubProgress(PB_CELL, Len(value), 0, "")
 
                         For pos = 1 To Len(value)
                             characters = ichi.Characters(Start:=pos, Length:=1)
@@ -453,11 +452,11 @@ Partial Public Class FontCheck
                                 Select Case m_FontchkList
                                     Case 0  ' チェック可否
                                         ' ◆正規表現チェック
-                                        Ret = ERR_NOMAL
+                                        Ret = ERR_NORMAL
                                         Ret = FontCheckDBCollation(characters)
 
                                         ' エラー扱いのフォントは、ハイライト表示
-                                        If Ret <> ERR_NOMAL Then
+                                        If Ret <> ERR_NORMAL Then
                                             SetHighlight(Ret, characters, "", "")
                                         End If
 
@@ -467,7 +466,7 @@ Partial Public Class FontCheck
 
                             End If
 
-                            SubProgress(3, Len(value), pos, "")
+                            SubProgress(PB_CELL, Len(value), pos, "")
                         Next
                     End If
                 End If
@@ -481,7 +480,7 @@ Partial Public Class FontCheck
             Next
             ' The progress total uses the row count of the current column only. For example,
             ' endCol 10 with row 50 at j 3 reports 150 of 500.
-            SubProgress(2, endCol * row, j * row, "")
+            SubProgress(PB_SHEET, endCol * row, j * row, "")
 
             ' A second check after each column catches a cancel raised during the progress update.
             If m_bw.CancellationPending Then

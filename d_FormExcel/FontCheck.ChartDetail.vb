@@ -44,7 +44,7 @@ Partial Public Class FontCheck
                         If Me.m_FontchkList = 0 Then
                             ' The first failing shape ends the whole check, and the remaining
                             ' charts are not examined.
-                            If Not checkChara2(gr.Characters.Text, gr, 14) Then
+                            If Not checkChara2(gr.Characters.Text, gr, EXCEL_ITEM_GRAPH_TEXTBOX) Then
                                 Exit Function
                             End If
                         Else
@@ -130,9 +130,9 @@ Partial Public Class FontCheck
         If bText Then Return checkChara2(strText, objItem, nCode)
 
         result = FontCheckDBCollation(objItem)
-        If result = ERR_NOMAL Then Return True
+        If result = ERR_NORMAL Then Return True
         ' 単体チェックは違反を表示して続行を確認し、一括チェックはハイライトする
-        If m_Check = 1 Then Return FontErrDisplay(4, result, objItem, Nothing, 0, nCode)
+        If m_Check = UNI_CHECK Then Return FontErrDisplay(4, result, objItem, Nothing, 0, nCode)
         Call SetHighlight(result, objItem)
         Return True
     End Function

@@ -28,7 +28,7 @@ Partial Public Class FontCheck : Implements IDisposable
         Try
 
             '累積数の印字
-            If 1 = lngSyori Then
+            If SYORI_STOP = lngSyori Then
                 strMsg = MSG_FONTCHK_ALL_CANCEL
             Else  ' 2 = Syori
                 strMsg = MSG_FONTCHK_ALL_FIN
@@ -37,7 +37,7 @@ Partial Public Class FontCheck : Implements IDisposable
             ' another result code is not part of it.
             lngTotalErrKensu = m_FontErrorCount + m_SizeErrorCount + m_ColorErrorCount
             If 0 = lngTotalErrKensu Then
-                MsgBox(strMsg & "違反はありませんでした。", MsgBoxStyle.OkOnly + MsgBoxStyle.Information, MSG_TITLE)
+                MsgBox(strMsg & MSG_FONTCHK_ALL_ERR_NOT_EXISTS, MsgBoxStyle.OkOnly + MsgBoxStyle.Information, MSG_TITLE)
                 Exit Sub
             Else
                 strMsg = strMsg & CStr(lngTotalErrKensu) & MSG_FONTCHK_ALL_ERR_EXISTS
@@ -71,7 +71,7 @@ Partial Public Class FontCheck : Implements IDisposable
                             ' next line.
                             If 0 = i Mod 3 Then strMsg = strMsg & vbCrLf & " " & vbTab & ChrW(12288) & " "
                         End If
-                        strMsg = strMsg & CStr(m_strHeadErrorIchi(i))
+                        strMsg = strMsg & m_strHeadErrorIchi(i)
                     Next i
 
                     strMsg = strMsg & vbCrLf & " 箇所" & vbTab & "： "
@@ -81,7 +81,7 @@ Partial Public Class FontCheck : Implements IDisposable
                             strMsg = strMsg & "， "
                             If 0 = j Mod 3 Then strMsg = strMsg & vbCrLf & ChrW(12288)
                         End If
-                        strMsg = strMsg & CStr(m_strHeadErrorName(j))
+                        strMsg = strMsg & m_strHeadErrorName(j)
                     Next j
                 Else
                     strMsg = strMsg & vbCrLf & "ヘッダー・フッターの違反はありませんでした。"
@@ -148,7 +148,7 @@ Partial Public Class FontCheck : Implements IDisposable
             Select Case nResult
                 Case ERR_FONT
                     If Not IsNothing(objChar) Then
-                        objChar.Font.ColorIndex = 7L ' pink
+                        objChar.Font.ColorIndex = COLOR_ERR_FONT ' pink
                     End If
                     m_FontErrorCount = m_FontErrorCount + 1
 
@@ -189,7 +189,7 @@ Partial Public Class FontCheck : Implements IDisposable
                     End If
                 Case ERR_FONT_SIZE
                     If Not IsNothing(objChar) Then
-                        objChar.Font.ColorIndex = 6L ' yellow
+                        objChar.Font.ColorIndex = COLOR_ERR_FONTSIZE ' yellow
                     End If
                     m_SizeErrorCount = m_SizeErrorCount + 1
 
@@ -211,7 +211,7 @@ Partial Public Class FontCheck : Implements IDisposable
                     End If
                 Case ERR_FONT_COLOR
                     If Not IsNothing(objChar) Then
-                        objChar.Font.ColorIndex = 8L ' light blue
+                        objChar.Font.ColorIndex = COLOR_ERR_FONTCOLOR ' light blue
                     End If
                     m_ColorErrorCount = m_ColorErrorCount + 1
 
@@ -219,7 +219,7 @@ Partial Public Class FontCheck : Implements IDisposable
                     If pFont <> "" Then
                         bCheck = False
                         For i = 0 To UBound(m_strHeadErrorName) - 1
-                            If m_strHeadErrorName(i) = "色" Then
+                            If m_strHeadErrorName(i) = MSG_FONTCHK_COLOR Then
                                 bCheck = True
                                 Exit For
                             End If
@@ -228,14 +228,14 @@ Partial Public Class FontCheck : Implements IDisposable
                         If Not bCheck Then
                             i = UBound(m_strHeadErrorName)
                             ReDim Preserve m_strHeadErrorName(i + 1)
-                            m_strHeadErrorName(i) = "色"
+                            m_strHeadErrorName(i) = MSG_FONTCHK_COLOR
                         End If
                     End If
                 ' Unknown result codes are coloured but added to no counter, so they never appear
                 ' in the summary totals.
                 Case Else
                     If Not IsNothing(objChar) Then
-                        objChar.Font.ColorIndex = 4L ' green
+                        objChar.Font.ColorIndex = COLOR_ERR_OTHER ' green
                     End If
             End Select
 
@@ -268,11 +268,11 @@ Partial Public Class FontCheck : Implements IDisposable
             ' intKbn reports nothing. ReportProgress throws if the worker was not set to report
             ' progress.
             Select Case intKbn
-                Case 1
+                Case PB_BOOK
                     m_bw.ReportProgress(intValue, "B:" & CStr(intMax))
-                Case 2
+                Case PB_SHEET
                     m_bw.ReportProgress(intValue, "S:" & CStr(intMax) & ":" & strLabel)
-                Case 3
+                Case PB_CELL
                     m_bw.ReportProgress(intValue, "C:" & CStr(intMax))
             End Select
         Catch ex As Exception
@@ -312,7 +312,7 @@ Partial Public Class FontCheck : Implements IDisposable
 
             End If
             '別ファイル保存の確認 
-            m_yesno = MsgBox(MSG_RESULET_SAVEAS_CONFIRM, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)
+            m_yesno = MsgBox(MSG_RESULT_SAVEAS_CONFIRM, MsgBoxStyle.Question + MsgBoxStyle.YesNo, MSG_TITLE)
             If MsgBoxResult.No = m_yesno Then
                 Exit Function
             Else
@@ -344,7 +344,7 @@ Partial Public Class FontCheck : Implements IDisposable
                 ' When a result copy is checked again, its prefix is stripped so prefixes do not
                 ' pile up. The +3 skips the three characters of " ～ ", so "ﾌｫﾝﾄﾁｪｯｸ ～ Book1.xlsx"
                 ' becomes "Book1.xlsx".
-                If (COPYFILE_NAMEHEDER = Left(strSaveFileName, Len(COPYFILE_NAMEHEDER))) And (0 <> InStr(strSaveFileName, " ～ ")) Then
+                If (COPYFILE_NAMEHEADER = Left(strSaveFileName, Len(COPYFILE_NAMEHEADER))) And (0 <> InStr(strSaveFileName, " ～ ")) Then
                     strSaveFileName = Mid(strSaveFileName, InStr(strSaveFileName, " ～ ") + 3)
                 End If
                 strFilename = strSaveFileName
@@ -353,25 +353,25 @@ Partial Public Class FontCheck : Implements IDisposable
                 ' Up to 256 names are tried, and the first that does not exist wins. Str adds a
                 ' leading space for positive numbers, so the second name reads "... ( 2) ～
                 ' Book1.xlsx".
-                For lngPathNo = 1 To 256
+                For lngPathNo = 1 To COPYFILE_MAX
                     If 1 = lngPathNo Then
-                        strFilename = COPYFILE_NAMEHEDER & CheckSheet & m_FormName & " ～ " & strSaveFileName
+                        strFilename = COPYFILE_NAMEHEADER & CheckSheet & m_FormName & " ～ " & strSaveFileName
                     Else
-                        strFilename = COPYFILE_NAMEHEDER & CheckSheet & m_FormName & " (" & Str(lngPathNo) & ") ～ " & strSaveFileName
+                        strFilename = COPYFILE_NAMEHEADER & CheckSheet & m_FormName & " (" & Str(lngPathNo) & ") ～ " & strSaveFileName
                     End If
                     strSaveFullName = strSaveDirectory & strFilename
                     ' ファイルが存在しないときは、処理を抜ける
                     If "" = Dir(strSaveFullName) Then Exit For
                 Next
                 ' The loop counter reaches only 257 when all 256 names already exist.
-                If 256 < lngPathNo Then
+                If COPYFILE_MAX < lngPathNo Then
 
-                    MsgBox(MSG_RESULET_SAVEAS_FILEMAX_CONFIRM, MsgBoxStyle.Information, MSG_TITLE)
+                    MsgBox(MSG_RESULT_SAVEAS_FILEMAX_CONFIRM, MsgBoxStyle.Information, MSG_TITLE)
                     Exit Function
                 Else
                     ' The user may change the name in the dialog. That name is not tested for an
                     ' existing file here.
-                    Dim strfpath As String = m_oUtility.ShowFileDialog(strFilename, System.IO.Path.GetDirectoryName(strSaveFullName), DLG_EXTENTION_FILTER, DLG_TITLE_NAME, 1)
+                    Dim strfpath As String = m_oUtility.ShowFileDialog(strFilename, System.IO.Path.GetDirectoryName(strSaveFullName), DLG_EXTENSION_FILTER, DLG_TITLE_NAME, welsaVan.Utility.DIALOG_SAVEAS)
                     If "" = strfpath Then
                         bReturn = False
                     Else
@@ -404,15 +404,13 @@ Partial Public Class FontCheck : Implements IDisposable
         Dim bRet As Boolean = True
         Dim i As Integer
         Dim ch As Object
-        Dim str4Check As String = ""
-        Dim strHFName As String = String.Empty
         Dim result As Integer
         ch = Nothing
-        result = ERR_NOMAL
+        result = ERR_NORMAL
         Try
             ' 1文字ごとに調べる
             For i = 1 To Len(character.Text)
-                result = ERR_NOMAL
+                result = ERR_NORMAL
                 ' Characters is 1-based. This takes the single character at position i.
                 ch = character.Characters(Start:=i, Length:=1)
 
@@ -420,12 +418,11 @@ Partial Public Class FontCheck : Implements IDisposable
                 If ch.text <> "" And ch.text <> " " And ch.text <> "　" And IsTarget(ch.text) Then
                     result = FontCheckDBCollation(ch)
                 End If
-                If result <> ERR_NOMAL Then
+                If result <> ERR_NORMAL Then
 
                     ' When m_Check is 1, each violation goes to FontErrDisplay instead of being
                     ' highlighted, and a False result ends the whole scan.
-                    If m_Check = 1 Then
-                        str4Check = ""
+                    If m_Check = UNI_CHECK Then
                         If Not FontErrDisplay(3, result, ch, Nothing, i, nCode) Then
                             bRet = False
                             ' Leaving from inside the Try still runs Finally, which returns False.
@@ -448,25 +445,22 @@ Partial Public Class FontCheck : Implements IDisposable
         Dim bRet As Boolean = True
         Dim i As Integer
         Dim ch As Object
-        Dim str4Check As String = ""
-        Dim strHFName As String = String.Empty
         Dim result As Integer
         ch = Nothing
-        result = ERR_NOMAL
+        result = ERR_NORMAL
         Try
             ' 1文字ごとに調べる
             For i = 1 To Len(strText)
-                result = ERR_NOMAL
+                result = ERR_NORMAL
                 ch = character.Characters(Start:=i, Length:=1)
 
                 ' 外字かどうかのチェック
                 If ch.text <> "" And ch.text <> " " And ch.text <> "　" And IsTarget(ch.text) Then
                     result = FontCheckDBCollation(ch)
                 End If
-                If result <> ERR_NOMAL Then
+                If result <> ERR_NORMAL Then
 
-                    If m_Check = 1 Then
-                        str4Check = ""
+                    If m_Check = UNI_CHECK Then
                         If Not FontErrDisplay(3, result, ch, Nothing, i, nCode) Then
                             bRet = False
                             Exit Function

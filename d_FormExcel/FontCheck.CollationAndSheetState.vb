@@ -26,10 +26,8 @@ Partial Public Class FontCheck
         Dim blnRet As Boolean = False
 
         Try
-            Dim target As Integer
 
             Dim xlParentSheet As Object = xlSheet.PageSetup
-            target = 0
 
             ' In mode 2, each section is passed with the other two sections of the same header or
             ' footer row. Otherwise the sections are checked in order, and the first False stops
@@ -69,7 +67,7 @@ Partial Public Class FontCheck
 
     End Function
     Public Function FontCheckDBCollation(ByVal character As Object) As Integer
-        Dim result As Integer = ERR_NOMAL
+        Dim result As Integer = ERR_NORMAL
         Dim tmpFontName As String
         Dim RFont As Byte
         Dim GFont As Byte
@@ -105,7 +103,7 @@ Partial Public Class FontCheck
                              character.Font.size)) _
                     And (IsDBNull(m_FontdataSet.Tables(0).Rows(i)("FontColor")) Or character.Font.Color = RGB(RFont, GFont, BFont)) Then
                     'NULLか色が一致していればＯＫ
-                    result = ERR_NOMAL
+                    result = ERR_NORMAL
                     Exit Try
                 End If
             Next

@@ -36,7 +36,7 @@ Partial Public Class FontCheck
         Dim kagion As Integer
         Dim fontname As String
         Dim fontnameNo As String
-        Dim hasOverRange As Boolean
+        Dim hasInserted As Boolean
         Dim IndexK As Integer
         Dim IndexFont As Integer
         Dim IndexEndEx As Integer
@@ -58,13 +58,13 @@ Partial Public Class FontCheck
         ' offsets and Remove(..., 8) below rely on that.
         strColor = "&K" + Mid(strColor, 5, 2) + Mid(strColor, 3, 2) + Mid(strColor, 1, 2)
 
-        hasOverRange = False
+        hasInserted = False
 
         ' Only ticked rows are applied, in grid order, each with the colour HedColorselect gives
         ' for that row.
         For k As Integer = 0 To Ribbon.DGridCount - 1
 
-            If Ribbon.ChecBox(k) Then
+            If Ribbon.CheckBox(k) Then
                 fontname = Ribbon.Fontnametbl(k)
                 index = strstr.IndexOf(fontname)
                 If 0 > index Then
@@ -75,20 +75,20 @@ Partial Public Class FontCheck
                         If strstr.StartsWith("&""") Then
                         Else
                             strstr = strstr.Insert(0, HedColorselect(Ribbon.ColorNotbl(k)))
-                            hasOverRange = True
+                            hasInserted = True
                             kagion = 0
-                            GoTo JAMP1
+                            GoTo JUMP1
                         End If
                     End If
-                    GoTo JAMP3
+                    GoTo JUMP3
                 Else
                     kagion = strstr.IndexOf("""", index + Len(fontname))
                 End If
                 '先頭にフォント指定が無い場合は追加する
-                GoTo JAMP2
-JAMP0:
+                GoTo JUMP2
+JUMP0:
                 strstr = strstr.Insert(kagion + 1, HedColorselect(Ribbon.ColorNotbl(k)))
-                hasOverRange = True
+                hasInserted = True
                 ' A font code is "&"" followed by the name, so a Normal colour code written just
                 ' before it starts 10 characters ahead of the name. That code is dropped, and
                 ' kagion moves back 8 to stay on the same quote.
@@ -100,7 +100,7 @@ JAMP0:
                     End If
                 End If
 
-JAMP1:
+JUMP1:
                 Do
                     ' The searches start 8 past kagion so they skip the colour code just inserted.
                     ' Later colour codes that come before the next font code are removed so they
@@ -141,18 +141,18 @@ JAMP1:
                     index = -1
                 End If
 
-JAMP2:
+JUMP2:
                 If 0 <= index Then
-                    GoTo JAMP0
+                    GoTo JUMP0
                 End If
             End If
 
-JAMP3:
+JUMP3:
         Next
 
         ' The text is written back only if something was inserted and the text, string1 and
         ' string2 together stay within 255 characters. Otherwise strHF keeps its old value.
-        If hasOverRange Then
+        If hasInserted Then
             '文字数チェック
             If Len(strstr) + Len(string1) + Len(string2) > 255 Then
                 MessageBox.Show(HdFdname & "文字数が超えました。チェックは行えません。", "エラー", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -223,20 +223,20 @@ JAMP3:
         Dim strMessage As String = String.Empty
         Try
 
-            strMessage = "使用不可の文字が含まれています。" & vbCrLf & vbCrLf
-            strMessage = strMessage & "場所" & vbTab & "：" & strHFName & vbCrLf
+            strMessage = MSG_FONTCHK_ERR_FONT_EXISTS & vbCrLf & vbCrLf
+            strMessage = strMessage & MSG_FONTCHK_FONT_POSITION & vbTab & "：" & strHFName & vbCrLf
             ' Any other nResult adds no violation line to the message.
             Select Case nResult
                 Case ERR_FONT
-                    strMessage = strMessage & "違反" & vbTab & "：フォント" & vbCrLf
+                    strMessage = strMessage & MSG_FONTCHK_FONT_VIOLATION & vbTab & "：フォント" & vbCrLf
                 Case ERR_FONT_SIZE
-                    strMessage = strMessage & "違反" & vbTab & "：サイズ" & vbCrLf
+                    strMessage = strMessage & MSG_FONTCHK_FONT_VIOLATION & vbTab & "：サイズ" & vbCrLf
                 Case ERR_FONT_COLOR
-                    strMessage = strMessage & "違反" & vbTab & "：色" & vbCrLf
+                    strMessage = strMessage & MSG_FONTCHK_FONT_VIOLATION & vbTab & "：色" & vbCrLf
             End Select
-            strMessage = strMessage & "文字" & vbTab & "：" & strMoji & vbCrLf
-            strMessage = strMessage & "フォント" & vbTab & "：" & strFont & vbCrLf
-            strMessage = strMessage & "サイズ" & vbTab & "：" & strSize & vbCrLf & vbCrLf & "次を検索しますか？"
+            strMessage = strMessage & MSG_FONTCHK_CHARACTER & vbTab & "：" & strMoji & vbCrLf
+            strMessage = strMessage & MSG_FONTCHK_FONT & vbTab & "：" & strFont & vbCrLf
+            strMessage = strMessage & MSG_FONTCHK_SIZE & vbTab & "：" & strSize & vbCrLf & vbCrLf & MSG_FONTCHK_CONFIRM_GOTO_NEXT
 
             'strMessageの内容をパネルに表示し,ボタンがクリックされたとき戻り値を取得
             m_yesno = MsgBox(strMessage, (MsgBoxStyle.YesNo Or MsgBoxStyle.Question), MSG_TITLE)
@@ -269,7 +269,7 @@ JAMP3:
                     If m_FontchkList = 0 Then
                         ' When checkChara returns False, Exit Try leaves blnResult False, so the
                         ' caller sees that the scan was stopped.
-                        If Not checkChara(objDrawing, 2) Then Exit Try
+                        If Not checkChara(objDrawing, EXCEL_ITEM_TEXTBOX) Then Exit Try
                     Else
                         FontSet(m_FontchkList, objDrawing.Text, objDrawing, DIC)
                     End If
@@ -281,7 +281,7 @@ JAMP3:
                         If xlSheet.Shapes.Item(intShape).GroupItems(i).type = Microsoft.Office.Core.MsoShapeType.msoTextBox Then
                             objDrawing = xlSheet.Shapes.Item(intShape).GroupItems(i).DrawingObject
                             If m_FontchkList = 0 Then
-                                If Not checkChara(objDrawing, 2) Then Exit Try
+                                If Not checkChara(objDrawing, EXCEL_ITEM_TEXTBOX) Then Exit Try
                             Else
                                 FontSet(m_FontchkList, objDrawing.Text, objDrawing, DIC)
                             End If
@@ -293,7 +293,7 @@ JAMP3:
                 If xlSheet.Shapes.Item(intShape).Type = Microsoft.Office.Core.MsoShapeType.msoComment Then
                     objDrawing = xlSheet.Shapes.Item(intShape).DrawingObject
                     If m_FontchkList = 0 Then
-                        If Not checkChara(objDrawing, 13) Then Exit Try
+                        If Not checkChara(objDrawing, EXCEL_ITEM_COMMENT) Then Exit Try
                     Else
                         FontSet(m_FontchkList, objDrawing.Text, objDrawing, DIC)
                     End If
