@@ -25,7 +25,7 @@ Public Class Ribbon
     ''' <summary>
     ''' This is non-zero while a command runs.
     ''' </summary>
-    Private m_Execute As Integer = 0
+    Private m_Execute As Integer = EXE_NUM_IDLE
     Private Property _Execute() As Integer
         Set(ByVal value As Integer)
             m_Execute = value
